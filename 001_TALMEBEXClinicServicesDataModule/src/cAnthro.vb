@@ -238,7 +238,7 @@ Public Class cAnthro
     ''' When height or weight is Nothing, the function ends without a Return and yields 0D.
     ''' BMIInString shows that 0 as empty text.
     ''' </summary>
-    Public Function CalculateBMI() As Decimal
+    Public Overloads Function CalculateBMI() As Decimal
         If Me.HeightInches IsNot Nothing Then
             If Me.WeightLBS IsNot Nothing Then
                 ' Height is passed in inches and weight in pounds. The base class computes
@@ -824,6 +824,16 @@ Public Class cAnthro
             _DiagnosedWeeksGestationNr = Value
         End Set
     End Property
+    ''' <summary>
+    ''' The visit type the measurement was taken at; "PG" marks a pregnancy visit. It is not part
+    ''' of the service record, so it stays Nothing until set.
+    ''' </summary>
+    Public Overridable Property ANTHRO_VISIT_TYPCd As String
+    ''' <summary>
+    ''' Descriptors of tracked properties, whose Name keys their OriginalValues entries.
+    ''' </summary>
+    Public Shared ReadOnly BirthMeasureInProperty As System.Reflection.PropertyInfo = GetType(cAnthro).GetProperty("BirthMeasureIn")
+    Public Shared ReadOnly WeeksGestationNrProperty As System.Reflection.PropertyInfo = GetType(cAnthro).GetProperty("WeeksGestationNr")
 
 #End Region
 

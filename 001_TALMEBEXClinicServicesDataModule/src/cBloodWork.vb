@@ -205,6 +205,23 @@ Public Class cBloodWork
         End Get
     End Property
 
+    ''' <summary>
+    ''' True when the record reports a lead level of 10 or higher (LeadLevelHighCd answered YES).
+    ''' </summary>
+    Public ReadOnly Property HasRisk As Boolean
+        Get
+            Return _LeadLevelHighCd IsNot Nothing AndAlso _LeadLevelHighCd.Trim.ToUpper = "YES"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True when blood was collected on or after afterDate (by day) and a hemoglobin or
+    ''' hematocrit value was recorded.
+    ''' </summary>
+    Public Function BloodWorkValuesAfter(ByVal afterDate As Date) As Boolean
+        Return _CollectionDt.HasValue AndAlso _CollectionDt.Value.Date >= afterDate.Date AndAlso (_Hemoglobin.HasValue OrElse _Hematocrit.HasValue)
+    End Function
+
     Public Property NotBloodWorkTakenIn As Boolean
         Get
             Return Not BloodWorkTakenIn

@@ -50,6 +50,25 @@ Public Class cInfantBorn
 
         End Set
     End Property
+    ''' <summary>
+    ''' BirthDate as a nullable date: Nothing while no birth date is set.
+    ''' </summary>
+    Public ReadOnly Property BirthDt() As Date?
+        Get
+            If _birthdate = Date.MinValue Then Return Nothing
+            Return _birthdate
+        End Get
+    End Property
+    ''' <summary>
+    ''' The following are not part of the service record, so they stay Nothing until set. RoleCd
+    ''' "BABY" marks a live-born infant; OrigCondBirthDt is the birth date first recorded and
+    ''' PtReferralInfantAssignDt the date the infant was assigned on a referral.
+    ''' </summary>
+    Public Property RoleCd() As String
+    Public Property InfantFirstNm() As String
+    Public Property InfantLastNm() As String
+    Public Property OrigCondBirthDt() As Date?
+    Public Property PtReferralInfantAssignDt() As Date?
 
     Public Sub New()
     End Sub

@@ -202,7 +202,7 @@ Public Function GetBFLevel(changedProfileDate As Date?, startDate As Date?, endD
         ' participants by birth date and first and last name.
         Dim latestPregnancy As cPregnancy =
         (From pregnant In Me.cPregnancyList
-         Where pregnant.TerminationInDateInd AndAlso
+         Where pregnant.ActualDeliveryDt.HasValue AndAlso
          pregnant.EffectiveDtDate.Month = profileDate.Value.Month AndAlso
          pregnant.EffectiveDtDate.Year = profileDate.Value.Year
          Order By pregnant.EffectiveDtDate Descending
@@ -214,9 +214,9 @@ Public Function GetBFLevel(changedProfileDate As Date?, startDate As Date?, endD
                              From part In Me.FamilyMember.BenefitFamily.CurrentParticipants
                              Where part.BirthDtDate.HasValue AndAlso
                              infantBorn.RoleCd.IsEqual("BABY") AndAlso
-                             part.BirthDtDate.Value = infantBorn.InfantBirthDt AndAlso
-                             part.FirstNm.IsEqual(infantBorn.InfantFirstNm) AndAlso
-                             part.LastNm.IsEqual(infantBorn.InfantLastNm)
+                             part.BirthDtDate.Value = infantBorn.BirthDate AndAlso
+                             part.FirstName.IsEqual(infantBorn.InfantFirstNm) AndAlso
+                             part.LastName.IsEqual(infantBorn.InfantLastNm)
                              Select part)
         End If
 

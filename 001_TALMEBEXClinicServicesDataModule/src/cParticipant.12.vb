@@ -104,6 +104,13 @@ Partial Public Class cParticipant
     End Function
 
     ''' <summary>
+    ''' Age in years on the given date, whole months as the fraction: 2 years 6 months gives 2.5.
+    ''' </summary>
+    Public Function AgeOnDate(ByVal asOfDate As DateTimeOffset?) As Decimal
+        Return CalculateAgeInMonths(Me.BirthDtDate, asOfDate.Value.Date) / 12D
+    End Function
+
+    ''' <summary>
     ''' Age in whole years, 0 when no date is given.
     ''' </summary>
     Public Function CalculateAgeInYears(ByVal theDate As Nullable(Of Date), ByVal asOf As Date) As Integer

@@ -175,9 +175,6 @@ Partial Public Class cParticipant
             Dim sortedList = SortedAnthroList
             Dim birthANTHRO = sortedList.FirstOrDefault(Function(thisAnthro) thisAnthro.BirthMeasureIn = True)
             sortedList.ForEach(Sub(thisanth)
-                                   ' Unlike the other overloads, gestation here is computed for
-                                   ' each record.
-                                   Dim weeksgest As Decimal = GetWeeksGestationForInfantAndChild(thisanth) ' Call GetWeeksGestation, which uses Recorded DT and Expected Delivery
                                    ' Setting up this data isn't needed for Mom records
                                    If thisanth.ANTHRO_VISIT_TYPCd <> "PG" Then
                                        ' Birth measurements never enter the growth lists.
@@ -185,7 +182,7 @@ Partial Public Class cParticipant
                                            ' Birth measurements are not added to the growth lists
                                        Else
                                            ' Update the data in the growth lists
-                                           AddHeightWtElements(growthser, thisanth, currGrowthData, weeksgest)
+                                           CreateGrowthChartObjects(currGrowthData, thisanth, birthANTHRO)
                                        End If
                                    End If
                                End Sub)

@@ -356,7 +356,7 @@ Partial Public Class cParticipant
     Public Function EBTIssuanceList(ByVal firstUseDt As DateTime, ByVal lastUseDt As DateTime) As ClientList(Of cParticipantEBTIssuance)
         Dim ls As New ClientList(Of cParticipantEBTIssuance)
         ' Both ends of the window are inclusive and compared by date only.
-        Dim l = From ebt In cParticipantEBTIssuanceList Where ebt.IssuedDt.Date >= firstUseDt.Date AndAlso ebt.IssuedDt.Date <= lastUseDt.Date
+        Dim l = From ebt In cParticipantEBTIssuanceList Where ebt.InsertDt.Date >= firstUseDt.Date AndAlso ebt.InsertDt.Date <= lastUseDt.Date
 
         If Not l Is Nothing AndAlso l.Count > 0 Then
             ls.AddRange(l)

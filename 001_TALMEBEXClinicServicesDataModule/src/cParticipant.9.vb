@@ -139,6 +139,21 @@ Partial Public Class cParticipant
         End Get
     End Property
     ''' <summary>
+    ''' The breastfeeding action of the last four infant or child interviews that record one,
+    ''' newest first, one "MM/dd/yyyy description" line each (the header shows it as a tooltip).
+    ''' </summary>
+    Public ReadOnly Property Last4BFDescriptions As String
+        Get
+            Dim codeService As New CodeService()
+            Dim lines = (From interview In cInterviewInfantList.Select(Function(i) New With {i.RecordedDt, i.BFActionCd}).Concat(
+                             cInterviewChildList.Select(Function(c) New With {c.RecordedDt, c.BFActionCd}))
+                         Where interview.BFActionCd IsNot Nothing
+                         Order By interview.RecordedDt Descending
+                         Select interview.RecordedDt.ToString("MM/dd/yyyy") & " " & codeService.GetCodeDescription(CodeTableEnum.BFAction, interview.BFActionCd)).Take(4)
+            Return String.Join(Environment.NewLine, lines)
+        End Get
+    End Property
+    ''' <summary>
     ''' To display M/F if SOGI is enabled or for Infants and Children
     ''' </summary>
     ''' <value></value>

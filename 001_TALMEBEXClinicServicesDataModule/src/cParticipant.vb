@@ -207,6 +207,12 @@ Partial Public Class cParticipant
         End Set
     End Property
 
+    ''' <summary>
+    ''' Descriptors of tracked properties, whose Name keys their OriginalValues entries.
+    ''' </summary>
+    Public Shared ReadOnly BirthDtProperty As System.Reflection.PropertyInfo = GetType(cParticipant).GetProperty("BirthDt")
+    Public Shared ReadOnly ExpectedBirthDtProperty As System.Reflection.PropertyInfo = GetType(cParticipant).GetProperty("ExpectedBirthDt")
+
     ' these properties are delegated to the family member
     Public Property BirthDt() As DateTimeOffset?
         Get

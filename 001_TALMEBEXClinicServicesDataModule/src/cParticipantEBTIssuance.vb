@@ -289,6 +289,15 @@ Public Class cParticipantEBTIssuance
         End Get
     End Property
 
+    ''' <summary>
+    ''' The year the issued benefits start in (FirstUseDt), 0 without a first use date.
+    ''' </summary>
+    Public ReadOnly Property FiscalYearNR() As Integer
+        Get
+            Return If(_FirstUseDt.HasValue, _FirstUseDt.Value.Year, 0)
+        End Get
+    End Property
+
     Public Sub New()
     End Sub
 

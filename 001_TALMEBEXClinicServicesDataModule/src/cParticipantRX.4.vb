@@ -108,26 +108,27 @@ Partial Public Class cParticipantRX
             Dim partIncFam As cParticipantIncFamily = part.cParticipantIncFamilyList.First
 
             ' A candidate must share an income-family row with this participant. An unsaved
-            ' row matches on participant ID and case number, and a saved row matches on row ID
+            ' row matches on participant ID and income family, and a saved row matches on row ID
             ' and participant ID. Distinct drops a participant matched through several rows.
             Dim lstParticipants As List(Of cParticipant) = (From compPart In parts
-                                                            Where Not (Not (compPart.GroupingID = currentPart.GroupingID AndAlso
-                                                                            compPart.GroupingID <> Guid.Empty AndAlso
-                                                                            compPart.ClientID <> currentPart.ClientID) AndAlso
-                                                                       compPart.GroupingID <> currentPart.ID AndAlso
+                                                            Where Not (Not (compPart.MomPart_ID = currentPart.MomPart_ID AndAlso
+                                                                            compPart.MomPart_ID <> Guid.Empty AndAlso
+                                                                            compPart.FMem_ID <> currentPart.FMem_ID) AndAlso
+                                                                       compPart.MomPart_ID <> currentPart.ID AndAlso
                                                                        compPart.IsActiveStatus)
                                                             From compIncFam In compPart.cParticipantIncFamilyList
                                                             Where If(compIncFam.IsNew,
-                                                                     compIncFam.ParticipantID = currentPart.ID AndAlso compIncFam.CaseNumber = partIncFam.CaseNumber,
-                                                                     compIncFam.ID = partIncFam.ID AndAlso compIncFam.ParticipantID = partIncFam.ParticipantID)
+                                                                     compIncFam.Part_ID = currentPart.ID AndAlso compIncFam.IncF_ID = partIncFam.IncF_ID,
+                                                                     compIncFam.ID = partIncFam.ID AndAlso compIncFam.Part_ID = partIncFam.Part_ID)
                                                             Select compPart Distinct).ToList()
 
             For Each cParent As cParticipant In lstParticipants
 
-                ' The related participant's latest active, non-deleted package starting on or
-                ' before firstUseDt is used. A participant with no such package is skipped.
+                ' The related participant's latest current package (its live list holds no
+                ' deleted ones) starting on or before firstUseDt is used. A participant with no
+                ' such package is skipped.
                 Dim currentPackage As cParticipantRX = (From package In cParent.cParticipantRXList
-                                                        Where package.NotDeleted() AndAlso package.IsActive() AndAlso package.EffectiveBegDtToUse.Date <= firstUseDt
+                                                        Where package.IsThisCurrentRx AndAlso package.EffectiveBegDtToUse.Date <= firstUseDt
                                                         Order By package.EffectiveBegDtToUse
                                                         Select package).LastOrDefault()
 
@@ -141,12 +142,12 @@ Partial Public Class cParticipantRX
 
                     For Each fi As cFIFoodItem In lstFoodItems  'loop through participants food package current FIs
 
-                        ' Items pair up on category, container and sub-container. Only the
+                        ' Items pair up on category, container and subcategory. Only the
                         ' first match is compared, and an unmatched item is ignored.
                         Dim replicatedFI As cFIFoodItem = (From food In lstCurrentParentFI
                                                            Where food.FoodCategoryID = fi.FoodCategoryID AndAlso
                                                                  food.ContainerID = fi.ContainerID AndAlso
-                                                                 food.SubContainerID = fi.SubContainerID
+                                                                 food.SubcategoryNr = fi.SubcategoryNr
                                                            Select food).FirstOrDefault()
 
                         If replicatedFI IsNot Nothing Then
@@ -163,7 +164,7 @@ Partial Public Class cParticipantRX
 
                                 Dim errorMessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage = errorMsgService.GetErrorMessage(4848)
                                 foodTypeAlert.Number = errorMessage.PublicErrorCd.ToString()
-                                foodTypeAlert.Details = errorMessage.PublicErrorDc
+                                foodTypeAlert.Description = errorMessage.PublicErrorDc
                                 alerts.Add(foodTypeAlert)
                                 Exit For
                             End If
@@ -284,7 +285,7 @@ Partial Public Class cParticipantRX
 
                     Dim errorDetail As String = String.Format(errorMessage.PublicErrorDc, sparms.ToArray())
 
-                    foodTypeAlert.Details = errorDetail
+                    foodTypeAlert.Description = errorDetail
 
                     alerts.Add(foodTypeAlert)
 
@@ -323,7 +324,7 @@ Partial Public Class cParticipantRX
 
                     Dim errorDetail As String = String.Format(errorMessage.PublicErrorDc, sparms.ToArray())
 
-                    foodTypeAlert.Details = errorDetail
+                    foodTypeAlert.Description = errorDetail
 
                     alerts.Add(foodTypeAlert)
 
@@ -360,7 +361,7 @@ Partial Public Class cParticipantRX
 
                     Dim errorDetail As String = String.Format(errorMessage.PublicErrorDc, sparms.ToArray())
 
-                    foodTypeAlert.Details = errorDetail
+                    foodTypeAlert.Description = errorDetail
 
                     alerts.Add(foodTypeAlert)
 
@@ -398,7 +399,7 @@ Partial Public Class cParticipantRX
 
                     Dim errorDetail As String = String.Format(errorMessage.PublicErrorDc, sparms.ToArray())
 
-                    foodTypeAlert.Details = errorDetail
+                    foodTypeAlert.Description = errorDetail
 
                     alerts.Add(foodTypeAlert)
 

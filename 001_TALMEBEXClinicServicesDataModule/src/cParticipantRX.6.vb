@@ -183,6 +183,13 @@ Partial Public Class cParticipantRX
 
 #Region " Public Sub New "
 
+    ''' <summary>
+    ''' An empty Rx for a translator or a clone to fill; the child lists start empty.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
 #End Region
 
 #Region " Friend Sub New "

@@ -150,7 +150,7 @@ Partial Public Class cParticipantRX
             ' items with the same ID are only changed as neighbours of that one.
             If Not containerList.Contains(containerID) Then
                 containerList.Add(containerID)
-                Dim containers = From cont In Me.cParticipantRxProdContainerList Where cont.ProdCon_ID = containerID
+                Dim containers = From cont In Me.cParticipantRxProdContainerList Where cont.PCon_ID = containerID
                 ' A LINQ query is never Nothing; the Count test alone decides whether this
                 ' container ID has product containers in this rx.
                 If containers IsNot Nothing AndAlso containers.Count > 0 Then 'if it is a container. It DOES NOT verify containerQuantity multiple items is equal to quantity of containers (regarding when the container goes into a combination) Config will have to take care of that.
@@ -166,7 +166,7 @@ Partial Public Class cParticipantRX
                             ' quantities go into their own F columns on this one row. Every
                             ' neighbour position above zero must be a key of fiSeqNrs, or the
                             ' lookup throws.
-                            Dim FINeighbors = From FIs In foodItems Where FIs.SFI_ID = foodItem.SFI_ID And FIs.ItemID <> foodItem.ItemID
+                            Dim FINeighbors = From FIs In foodItems Where FIs.SFI_ID = foodItem.SFI_ID And FIs.ContainerID <> foodItem.ContainerID
                             If FINeighbors IsNot Nothing Then
                                 For Each fIneighbor As cFIFoodItem In FINeighbors
                                     If fIneighbor.FISeqNr > 0 Then
@@ -186,7 +186,7 @@ Partial Public Class cParticipantRX
                         Else
                             ' Without a dataset, the neighbours at other positions take the
                             ' month code and direct-ship flag just assigned to this item.
-                            Dim FINeighbors = From FIs In foodItems Where FIs.SFI_ID = foodItem.SFI_ID And FIs.ItemID <> foodItem.ItemID
+                            Dim FINeighbors = From FIs In foodItems Where FIs.SFI_ID = foodItem.SFI_ID And FIs.ContainerID <> foodItem.ContainerID
                             For Each fIneighbor As cFIFoodItem In FINeighbors
                                 If fIneighbor.FISeqNr > 0 AndAlso fIneighbor.FISeqNr <> foodItem.FISeqNr Then
                                     fIneighbor.OddEvenCd = foodItem.OddEvenCd

@@ -53,9 +53,9 @@ Namespace Custom
 		End Property
 
 		''' <summary>
-		''' yy reads and writes the alert text given to the constructors.
+		''' Reads and writes the alert text given to the constructors.
 		''' </summary>
-		Public Property yy() As String
+		Public Property Description() As String
 			Get
 				Return _alert
 			End Get

@@ -211,6 +211,12 @@ Namespace Custom
 
 
         ''' <summary>
+        ''' An empty point, used to call Prepare on a list of points.
+        ''' </summary>
+        Public Sub New()
+        End Sub
+
+        ''' <summary>
         ''' The caller supplies the growth rows, so no service call is made. GetAge must run before
         ''' GetChartData because the chart flags it sets decide whether any rows are kept.
         ''' anthropometric must not be Nothing, since its PrevAnthro and NextAnthro are read here.
@@ -383,7 +389,7 @@ Namespace Custom
         ''' </summary>
         ''' <param name="growthData"></param>
         ''' <remarks></remarks>
-        Private Sub GetChartData(ByVal growthData As ClientList(Of cGrowthData))
+        Private Overloads Sub GetChartData(ByVal growthData As ClientList(Of cGrowthData))
             'Referenced the code from Infants.vb and WeightLegerChartData 
             If _childChart = True Then
 

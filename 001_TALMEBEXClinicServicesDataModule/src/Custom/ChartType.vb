@@ -591,6 +591,25 @@ Namespace Custom
       GetChartData(growthser, Me.Anthro)
     End Sub
 
+    ''' <summary>
+    ''' Sets the list context the change columns read, taking the points in measurement order
+    ''' (collected date, else recorded date): the first is marked FirstWithinList, and each point
+    ''' gets the percentiles of the point before it, which in turn gets this point's as its next.
+    ''' </summary>
+    Public Sub Prepare(ByVal list As IEnumerable(Of ChartType))
+      Dim previous As ChartType = Nothing
+      For Each point As ChartType In list.OrderBy(Function(p) If(p._anthropometric.CollectedDt, p._anthropometric.RecordedDt)).ToList()
+        point.FirstWithinList = previous Is Nothing
+        If previous IsNot Nothing Then
+          point.PrevPercentile = previous.UnadjustedPercentile
+          point.PrevAdjustedPercentile = previous.AdjustedPercentile
+          previous.NextPercentile = point.UnadjustedPercentile
+          previous.NextAdjustedPercentile = point.AdjustedPercentile
+        End If
+        previous = point
+      Next
+    End Sub
+
 #End Region
 
   End Class

@@ -25,6 +25,12 @@ Public Class Head2PiRAge
 #End Region
 
 #Region "Constructors"
+    ''' <summary>
+    ''' An empty point, used to call Prepare on a list of points.
+    ''' </summary>
+    Public Sub New()
+    End Sub
+
     Public Sub New(ByVal growthData As TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of TALMEBEX.GrowthDataController.Interface.BusinessEntities.cGrowthData), ByVal anthropometric As cAnthro, ByVal birthDate As Date, ByVal sexCode As String, ByVal weeksGestation As Decimal)
         _anthropometric = anthropometric
         _birthDate = birthDate
@@ -264,7 +270,7 @@ Public Class Head2PiRAge
         End If
 
     End Function
-    Private Sub GetChartData(ByVal growthData As TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of TALMEBEX.GrowthDataController.Interface.BusinessEntities.cGrowthData))
+    Private Overloads Sub GetChartData(ByVal growthData As TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of TALMEBEX.GrowthDataController.Interface.BusinessEntities.cGrowthData))
         'For Head to Pir chart , chartTypeCd = "D" & For Length chart , chartTypeCd = "B"
 
 

@@ -23,6 +23,12 @@ Public Class HeightAge
 #End Region
 
 #Region "Constructors"
+    ''' <summary>
+    ''' An empty point, used to call Prepare on a list of points.
+    ''' </summary>
+    Public Sub New()
+    End Sub
+
     Public Sub New(ByVal growthData As TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of TALMEBEX.GrowthDataController.Interface.BusinessEntities.cGrowthData), ByVal anthropometric As cAnthro, ByVal birthDate As Date, ByVal sexCode As String, ByVal weeksGestation As Decimal)
         _anthropometric = anthropometric
         _birthDate = birthDate
@@ -222,7 +228,7 @@ Public Class HeightAge
     ''' Only the list for the active chart is rebuilt. The list for the other chart keeps whatever
     ''' it held before.
     ''' </summary>
-    Private Sub GetChartData(ByVal growthData As TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of TALMEBEX.GrowthDataController.Interface.BusinessEntities.cGrowthData))
+    Private Overloads Sub GetChartData(ByVal growthData As TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of TALMEBEX.GrowthDataController.Interface.BusinessEntities.cGrowthData))
         'For Head to Pir chart , chartTypeCd = "D" & For Length chart , chartTypeCd = "B"
         If _infantChart Then
             Dim result = From gData In growthData _

@@ -30,6 +30,12 @@ Namespace Custom
                 _growthdataservice = value
             End Set
         End Property
+        ''' <summary>
+        ''' An empty point, used to call Prepare on a list of points.
+        ''' </summary>
+        Public Sub New()
+        End Sub
+
         Sub New(ByVal growthData As ClientList(Of cGrowthData), ByVal anthropometric As cAnthro, ByVal birthDate As Date,
                 ByVal sexCode As String, ByVal weeksGestation As Decimal)
             _anthropometric = anthropometric
@@ -271,7 +277,7 @@ Namespace Custom
         ''' Keeps only rows for the chosen chart code and the participant's sex. With neither flag
         ''' set, both lists are left untouched.
         ''' </summary>
-        Private Sub GetChartData(ByVal growthData As ClientList(Of cGrowthData))
+        Private Overloads Sub GetChartData(ByVal growthData As ClientList(Of cGrowthData))
 
             If _infantChart Then
                 _infantGrowthData = New ClientList(Of cGrowthData)(From gData In growthData Where gData.ChartTypeCd.IsEqual("A") And gData.SexCd.IsEqual(_sex) Select gData)

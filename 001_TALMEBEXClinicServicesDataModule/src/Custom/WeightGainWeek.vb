@@ -195,7 +195,7 @@ Namespace Custom
         ''' <summary>
         ''' The chart code and sex are fixed, so the same rows are chosen for every participant.
         ''' </summary>
-        Private Sub GetChartData(ByVal growthData As ClientList(Of cGrowthData))
+        Private Overloads Sub GetChartData(ByVal growthData As ClientList(Of cGrowthData))
             Dim criteria = New Hashtable()
 
             criteria.Add("ChartTypeCd", "I")

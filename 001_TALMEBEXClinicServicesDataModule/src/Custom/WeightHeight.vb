@@ -23,6 +23,12 @@ Namespace Custom
         Private IsInfant As Boolean
 
         ''' <summary>
+        ''' An empty point, used to call Prepare on a list of points.
+        ''' </summary>
+        Public Sub New()
+        End Sub
+
+        ''' <summary>
         ''' Order matters here. GetAge sets the infant and child flags, which IsInfant copies and
         ''' GetChartData uses to pick rows. _sex must be set before GetChartData filters on it.
         ''' anthropometric must not be Nothing, because its PrevAnthro and NextAnthro are read.
@@ -250,7 +256,7 @@ Namespace Custom
         ''' sex. Every other case gets the "E" rows, including ages past 60.5 where neither flag is
         ''' set.
         ''' </summary>
-        Private Sub GetChartData(ByVal growthData As ClientList(Of cGrowthData))
+        Private Overloads Sub GetChartData(ByVal growthData As ClientList(Of cGrowthData))
 
             If (_infantChart) Then
                 _infantGrowthData = New ClientList(Of cGrowthData)(From gData In growthData
