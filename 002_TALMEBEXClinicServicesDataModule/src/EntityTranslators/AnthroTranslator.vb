@@ -125,9 +125,9 @@ Namespace EntityTranslators
         ''' <param name="service">Translator Service to establish context</param>
         ''' <param name="value">Anthro Business Entity</param>
         ''' <returns>Anthro Service Contract</returns>
-        Protected Overrides Function BusinessToService(ByVal service As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As cAnthro) As Services.ClinicServices.BusinessObjects.Anthro
+        Protected Overrides Function BusinessToService(ByVal service As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As cAnthro) As TALMEBEX.Services.ClinicServices.BusinessObjects.Anthro
 
-            Dim tmpSC As New Services.ClinicServices.BusinessObjects.Anthro
+            Dim tmpSC As New TALMEBEX.Services.ClinicServices.BusinessObjects.Anthro
 
 #Region "Contract Set"
 
@@ -210,7 +210,7 @@ Namespace EntityTranslators
         ''' <param name="service">Translator Service to establish context</param>
         ''' <param name="value">Anthro Service Contract</param>
         ''' <returns>Anthro Business Entity</returns>
-        Protected Overrides Function ServiceToBusiness(ByVal service As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.Anthro) As cAnthro
+        Protected Overrides Function ServiceToBusiness(ByVal service As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.Anthro) As cAnthro
 
             Dim tmpBO As New cAnthro
 

@@ -122,9 +122,9 @@ Namespace EntityTranslators
         ''' <param name="service">Translator Service to establish context</param>
         ''' <param name="value">Application Business Entity</param>
         ''' <returns>Application Service Contract</returns>
-        Protected Overrides Function BusinessToService(ByVal service As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As cApplication) As Services.ClinicServices.BusinessObjects.Application
+        Protected Overrides Function BusinessToService(ByVal service As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As cApplication) As TALMEBEX.Services.ClinicServices.BusinessObjects.Application
 
-            Dim tmpSC As New Services.ClinicServices.BusinessObjects.Application
+            Dim tmpSC As New TALMEBEX.Services.ClinicServices.BusinessObjects.Application
 
 #Region "Contract Set"
 
@@ -216,11 +216,11 @@ Namespace EntityTranslators
             ' Each child list goes through the translator service so every item uses its own
             ' translator. None of the four list properties may be Nothing, because ToArray is
             ' called on the cast result.
-            tmpSC.ParticipantStatusList = service.Translate(Of Services.ClinicServices.BusinessObjects.ParticipantStatus())(CType(value.cParticipantStatusList, List(Of cParticipantStatus)).ToArray())
+            tmpSC.ParticipantStatusList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantStatus())(CType(value.cParticipantStatusList, List(Of cParticipantStatus)).ToArray())
             ' Deleted items travel in their own arrays, separate from the live ones.
-            tmpSC.ParticipantStatusDeletedList = service.Translate(Of Services.ClinicServices.BusinessObjects.ParticipantStatus())(CType(value.cParticipantStatusDeletedList, List(Of cParticipantStatus)).ToArray())
-            tmpSC.CertificationList = service.Translate(Of Services.ClinicServices.BusinessObjects.Certification())(CType(value.cCertificationList, List(Of cCertification)).ToArray())
-            tmpSC.CertificationDeletedList = service.Translate(Of Services.ClinicServices.BusinessObjects.Certification())(CType(value.cCertificationDeletedList, List(Of cCertification)).ToArray())
+            tmpSC.ParticipantStatusDeletedList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantStatus())(CType(value.cParticipantStatusDeletedList, List(Of cParticipantStatus)).ToArray())
+            tmpSC.CertificationList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.Certification())(CType(value.cCertificationList, List(Of cCertification)).ToArray())
+            tmpSC.CertificationDeletedList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.Certification())(CType(value.cCertificationDeletedList, List(Of cCertification)).ToArray())
 #End Region
 
             Return tmpSC
@@ -232,7 +232,7 @@ Namespace EntityTranslators
         ''' <param name="service">Translator Service to establish context</param>
         ''' <param name="value">Application Service Contract</param>
         ''' <returns>Application Business Entity</returns>
-        Protected Overrides Function ServiceToBusiness(ByVal service As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.Application) As cApplication
+        Protected Overrides Function ServiceToBusiness(ByVal service As TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.Application) As cApplication
 
             Dim tmpBO As New cApplication
 

@@ -16,7 +16,7 @@ Namespace EntityTranslators
 ''' change flags and no recorded original values.
 ''' </summary>
 Public Class BFPCAssignmentTranslator
-    Inherits TALMEBEX.Infrastructure.Library.EntityTranslators.EntityMapperTranslator(Of cBFPCAssignment, Services.ClinicServices.BusinessObjects.BFPCAssignment)
+    Inherits TALMEBEX.Infrastructure.Library.EntityTranslators.EntityMapperTranslator(Of [Interface].BusinessEntities.cBFPCAssignment, TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCAssignment)
 
     Private _sessionId As Guid
     Public Sub New()
@@ -53,9 +53,9 @@ Public Class BFPCAssignmentTranslator
 
     End Function
 
-    Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cBFPCAssignment) As Services.ClinicServices.BusinessObjects.BFPCAssignment
+    Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cBFPCAssignment) As TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCAssignment
 
-        Dim newValue As New Services.ClinicServices.BusinessObjects.BFPCAssignment
+        Dim newValue As New TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCAssignment
 
         newValue.BFam_ID = value.BFam_ID
         newValue.BFPC_ID = value.BFPC_ID
@@ -63,9 +63,9 @@ Public Class BFPCAssignmentTranslator
         Return newValue
     End Function
 
-    Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.BFPCAssignment) As cBFPCAssignment
+    Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCAssignment) As [Interface].BusinessEntities.cBFPCAssignment
 
-        Dim newValue As New cBFPCAssignment
+        Dim newValue As New [Interface].BusinessEntities.cBFPCAssignment
 
         newValue.BFam_ID = value.BFam_ID
         newValue.BFPC_ID = value.BFPC_ID
@@ -79,7 +79,7 @@ End Class
 ''' deleted, through the per-row translator registered with the service.
 ''' </summary>
 Public Class BFPCCaseloadSearchDatasetTranslator
-    Inherits TALMEBEX.Infrastructure.Library.EntityTranslators.EntityMapperTranslator(Of cBFPCCaseloadSearchDatasetEntity, Services.ClinicServices.BusinessObjects.BFPCCaseloadSearchDatasetEntity)
+    Inherits TALMEBEX.Infrastructure.Library.EntityTranslators.EntityMapperTranslator(Of cBFPCCaseloadSearchDatasetEntity, TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearchDatasetEntity)
 
     Private _sessionId As Guid
     Public Sub New()
@@ -112,22 +112,22 @@ Public Class BFPCCaseloadSearchDatasetTranslator
 
     End Function
 
-    Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cBFPCCaseloadSearchDatasetEntity) As Services.ClinicServices.BusinessObjects.BFPCCaseloadSearchDatasetEntity
+    Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cBFPCCaseloadSearchDatasetEntity) As TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearchDatasetEntity
 
-        Dim newValue As New Services.ClinicServices.BusinessObjects.BFPCCaseloadSearchDatasetEntity
+        Dim newValue As New TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearchDatasetEntity
 
         ' Every outgoing dataset carries a session id, resolved as in GetSessionID.
         newValue.SessionID = Me.GetSessionID
 
         ' Both client lists must be non-null because ToArray is called on them directly. The
         ' deleted rows travel in their own list and are never merged into the current ones.
-        newValue.BFPCCaseloadSearchList = service.Translate(Of Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch())(value.cBFPCCaseloadSearchList.ToArray)
-        newValue.BFPCCaseloadSearchDeletedList = service.Translate(Of Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch())(value.cBFPCCaseloadSearchDeletedList.ToArray)
+        newValue.BFPCCaseloadSearchList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch())(value.cBFPCCaseloadSearchList.ToArray)
+        newValue.BFPCCaseloadSearchDeletedList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch())(value.cBFPCCaseloadSearchDeletedList.ToArray)
 
         Return newValue
     End Function
 
-    Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.BFPCCaseloadSearchDatasetEntity) As cBFPCCaseloadSearchDatasetEntity
+    Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearchDatasetEntity) As cBFPCCaseloadSearchDatasetEntity
 
         Dim newValue As New cBFPCCaseloadSearchDatasetEntity
         ' Service messages are carried back on the client entity next to the rows.
@@ -148,7 +148,7 @@ End Class
 ''' them, so an unedited date goes back exactly as it was received.
 ''' </summary>
 Public Class BFPCCaseloadSearchTranslator
-    Inherits TALMEBEX.Infrastructure.Library.EntityTranslators.EntityMapperTranslator(Of cBFPCCaseLoadSearch, Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch)
+    Inherits TALMEBEX.Infrastructure.Library.EntityTranslators.EntityMapperTranslator(Of cBFPCCaseLoadSearch, TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch)
 
     Private _stfpId As Guid
     Private _users As Dictionary(Of Guid, String)
@@ -209,9 +209,9 @@ Public Class BFPCCaseloadSearchTranslator
 
     End Function
 
-    Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cBFPCCaseLoadSearch) As Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch
+    Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cBFPCCaseLoadSearch) As TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch
 
-        Dim newValue As New Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch
+        Dim newValue As New TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch
 
         ' The new and changed flags pass through as the screen entity holds them; this translator
         ' never sets them.
@@ -279,7 +279,7 @@ Public Class BFPCCaseloadSearchTranslator
         Return newValue
     End Function
 
-    Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch) As cBFPCCaseLoadSearch
+    Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.BFPCCaseloadSearch) As cBFPCCaseLoadSearch
 
         Dim newValue As New cBFPCCaseLoadSearch
 

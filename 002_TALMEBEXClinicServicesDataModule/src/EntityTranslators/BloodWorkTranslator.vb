@@ -17,7 +17,7 @@ Namespace EntityTranslators
     ''' details.
     ''' </summary>
     Public Class BloodWorkTranslator
-        Inherits EntityMapperTranslator(Of cBloodWork, Services.ClinicServices.BusinessObjects.BloodWork)
+        Inherits EntityMapperTranslator(Of cBloodWork, TALMEBEX.Services.ClinicServices.BusinessObjects.BloodWork)
 
         ''' <summary>
         ''' Set default constructor
@@ -130,9 +130,9 @@ Namespace EntityTranslators
         ''' <param name="value"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Overrides Function BusinessToService(service As IEntityTranslatorService, value As cBloodWork) As Services.ClinicServices.BusinessObjects.BloodWork
+        Protected Overrides Function BusinessToService(service As IEntityTranslatorService, value As cBloodWork) As TALMEBEX.Services.ClinicServices.BusinessObjects.BloodWork
 
-            Dim translation As New Services.ClinicServices.BusinessObjects.BloodWork
+            Dim translation As New TALMEBEX.Services.ClinicServices.BusinessObjects.BloodWork
 
             translation.isNew = value.isNew
             translation.isChanged = value.isChanged
@@ -206,7 +206,7 @@ Namespace EntityTranslators
         ''' <param name="value"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As Services.ClinicServices.BusinessObjects.BloodWork) As cBloodWork
+        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As TALMEBEX.Services.ClinicServices.BusinessObjects.BloodWork) As cBloodWork
 
             Dim translation As New cBloodWork
 

@@ -8,7 +8,7 @@ Namespace EntityTranslators
 ''' records record their loaded values in OriginalValues. Outbound records get audit stamps.
 ''' </summary>
 Public Class BreastPumpTranslator
-    Inherits EntityMapperTranslator(Of [Interface].BusinessEntities.cBreastPump, Services.ClinicServices.BusinessObjects.BreastPump)
+    Inherits EntityMapperTranslator(Of [Interface].BusinessEntities.cBreastPump, TALMEBEX.Services.ClinicServices.BusinessObjects.BreastPump)
 
     ''' <summary>
     ''' An empty value means no staff ID was supplied, so GetStfpID asks the login service instead.
@@ -72,8 +72,8 @@ Public Class BreastPumpTranslator
         Return retVal
     End Function
 
-    Protected Overrides Function BusinessToService(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cBreastPump) As Services.ClinicServices.BusinessObjects.BreastPump
-        Dim retVal As New Services.ClinicServices.BusinessObjects.BreastPump
+    Protected Overrides Function BusinessToService(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cBreastPump) As TALMEBEX.Services.ClinicServices.BusinessObjects.BreastPump
+        Dim retVal As New TALMEBEX.Services.ClinicServices.BusinessObjects.BreastPump
         retVal.isNew = value.isNew
         retVal.isChanged = value.isChanged
         retVal.ID = value.ID
@@ -126,13 +126,13 @@ Public Class BreastPumpTranslator
         End If
         ' Both supply lists must be set, or ToArray fails. The deleted list lets the service
         ' remove those supplies.
-        retVal.BFSupplyList = service.Translate(Of Services.ClinicServices.BusinessObjects.BFSupply())(value.cBFSupplyList.ToArray)
-        retVal.BFSupplyDeletedList = service.Translate(Of Services.ClinicServices.BusinessObjects.BFSupply())(value.cBFSupplyDeletedList.ToArray)
+        retVal.BFSupplyList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.BFSupply())(value.cBFSupplyList.ToArray)
+        retVal.BFSupplyDeletedList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.BFSupply())(value.cBFSupplyDeletedList.ToArray)
 
         Return retVal
     End Function
 
-    Protected Overrides Function ServiceToBusiness(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.BreastPump) As [Interface].BusinessEntities.cBreastPump
+    Protected Overrides Function ServiceToBusiness(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.BreastPump) As [Interface].BusinessEntities.cBreastPump
         Dim retVal As New [Interface].BusinessEntities.cBreastPump
         ' Only fields from this record may sit in OriginalValues, or change tracking compares
         ' against stale entries.

@@ -16,7 +16,7 @@ Namespace EntityTranslators
     ''' from the service are shown in local time, and saving stamps the insert and modify details.
     ''' </summary>
     Public Class BreastfeedingTranslator
-        Inherits EntityMapperTranslator(Of cBreastfeeding, Services.ClinicServices.BusinessObjects.Breastfeeding)
+        Inherits EntityMapperTranslator(Of cBreastfeeding, TALMEBEX.Services.ClinicServices.BusinessObjects.Breastfeeding)
 
         ''' <summary>
         ''' Set default contructor
@@ -129,9 +129,9 @@ Namespace EntityTranslators
         ''' <param name="value"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Overrides Function BusinessToService(service As IEntityTranslatorService, value As cBreastfeeding) As Services.ClinicServices.BusinessObjects.Breastfeeding
+        Protected Overrides Function BusinessToService(service As IEntityTranslatorService, value As cBreastfeeding) As TALMEBEX.Services.ClinicServices.BusinessObjects.Breastfeeding
 
-            Dim translation As New Services.ClinicServices.BusinessObjects.Breastfeeding
+            Dim translation As New TALMEBEX.Services.ClinicServices.BusinessObjects.Breastfeeding
 
             translation.isNew = value.isNew
             translation.isChanged = value.isChanged
@@ -194,7 +194,7 @@ Namespace EntityTranslators
         ''' <param name="value"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As Services.ClinicServices.BusinessObjects.Breastfeeding) As cBreastfeeding
+        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As TALMEBEX.Services.ClinicServices.BusinessObjects.Breastfeeding) As cBreastfeeding
 
             Dim translation As New cBreastfeeding
 

@@ -8,7 +8,7 @@ Namespace EntityTranslators
 ''' messages.
 ''' </summary>
 Public Class CertificationSnapshotDataSetTranslator
-    Inherits EntityMapperTranslator(Of [Interface].BusinessEntities.cCertificationSnapshotDataSetEntity, Services.ClinicServices.BusinessObjects.CertificationSnapshotDataSetEntity)
+    Inherits EntityMapperTranslator(Of [Interface].BusinessEntities.cCertificationSnapshotDataSetEntity, TALMEBEX.Services.ClinicServices.BusinessObjects.CertificationSnapshotDataSetEntity)
 
     ''' <summary>
     ''' An empty value means no session was supplied, so GetSessionID asks the login service
@@ -46,18 +46,18 @@ Public Class CertificationSnapshotDataSetTranslator
         Return retVal
     End Function
 
-    Protected Overrides Function BusinessToService(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cCertificationSnapshotDataSetEntity) As Services.ClinicServices.BusinessObjects.CertificationSnapshotDataSetEntity
+    Protected Overrides Function BusinessToService(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cCertificationSnapshotDataSetEntity) As TALMEBEX.Services.ClinicServices.BusinessObjects.CertificationSnapshotDataSetEntity
         ' Only the session ID and the two lists are sent. Both lists must be set, or ToArray
         ' fails.
-        Return New Services.ClinicServices.BusinessObjects.CertificationSnapshotDataSetEntity With {
+        Return New TALMEBEX.Services.ClinicServices.BusinessObjects.CertificationSnapshotDataSetEntity With {
             .SessionID = GetSessionID(),
-            .CertificationSnapshotList = service.Translate(Of Services.ClinicServices.BusinessObjects.CertificationSnapshot())(value.cCertificationSnapshotList.ToArray()),
-            .CertificationSnapshotDeletedList = service.Translate(Of Services.ClinicServices.BusinessObjects.CertificationSnapshot())(value.cCertificationSnapshotDeletedList.ToArray())
+            .CertificationSnapshotList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.CertificationSnapshot())(value.cCertificationSnapshotList.ToArray()),
+            .CertificationSnapshotDeletedList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.CertificationSnapshot())(value.cCertificationSnapshotDeletedList.ToArray())
             }
 
     End Function
 
-    Protected Overrides Function ServiceToBusiness(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.CertificationSnapshotDataSetEntity) As [Interface].BusinessEntities.cCertificationSnapshotDataSetEntity
+    Protected Overrides Function ServiceToBusiness(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.CertificationSnapshotDataSetEntity) As [Interface].BusinessEntities.cCertificationSnapshotDataSetEntity
         ' Service messages are kept so the caller can show what the service reported.
         Dim retVal As New [Interface].BusinessEntities.cCertificationSnapshotDataSetEntity With {
                 .cServiceMessages = New Infrastructure.Interface.BusinessEntities.ClientList(Of String)(value.ServiceMessages)

@@ -12,7 +12,7 @@ Namespace EntityTranslators
     ''' other field passes through.
     ''' </summary>
     Public Class ClinicRosterFamilyTranslator
-        Inherits EntityMapperTranslator(Of cClinicRosterFamily, Services.ClinicServices.BusinessObjects.ClinicRosterFamily)
+        Inherits EntityMapperTranslator(Of cClinicRosterFamily, TALMEBEX.Services.ClinicServices.BusinessObjects.ClinicRosterFamily)
 
         Private _stfpId As Guid
         Public Sub New()
@@ -64,9 +64,9 @@ Namespace EntityTranslators
 
         End Function
 
-        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cClinicRosterFamily) As Services.ClinicServices.BusinessObjects.ClinicRosterFamily
+        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cClinicRosterFamily) As TALMEBEX.Services.ClinicServices.BusinessObjects.ClinicRosterFamily
 
-            Dim newValue As New Services.ClinicServices.BusinessObjects.ClinicRosterFamily
+            Dim newValue As New TALMEBEX.Services.ClinicServices.BusinessObjects.ClinicRosterFamily
 
             newValue.isNew = value.isNew
             newValue.isChanged = value.isChanged
@@ -92,7 +92,7 @@ Namespace EntityTranslators
             Return newValue
         End Function
 
-        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.ClinicRosterFamily) As cClinicRosterFamily
+        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.ClinicRosterFamily) As cClinicRosterFamily
 
             Dim newValue As New cClinicRosterFamily
 
@@ -122,7 +122,7 @@ Namespace EntityTranslators
     ''' Same mapping as the family translator, for a member link keyed by FFMemberID.
     ''' </summary>
     Public Class ClinicRosterMemberTranslator
-        Inherits EntityMapperTranslator(Of cClinicRosterMember, Services.ClinicServices.BusinessObjects.ClinicRosterMember)
+        Inherits EntityMapperTranslator(Of cClinicRosterMember, TALMEBEX.Services.ClinicServices.BusinessObjects.ClinicRosterMember)
 
         Private _stfpId As Guid
         Public Sub New()
@@ -170,9 +170,9 @@ Namespace EntityTranslators
 
         End Function
 
-        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cClinicRosterMember) As Services.ClinicServices.BusinessObjects.ClinicRosterMember
+        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cClinicRosterMember) As TALMEBEX.Services.ClinicServices.BusinessObjects.ClinicRosterMember
 
-            Dim newValue As New Services.ClinicServices.BusinessObjects.ClinicRosterMember
+            Dim newValue As New TALMEBEX.Services.ClinicServices.BusinessObjects.ClinicRosterMember
 
             newValue.isNew = value.isNew
             newValue.isChanged = value.isChanged
@@ -196,7 +196,7 @@ Namespace EntityTranslators
             Return newValue
         End Function
 
-        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.ClinicRosterMember) As cClinicRosterMember
+        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.ClinicRosterMember) As cClinicRosterMember
 
             Dim newValue As New cClinicRosterMember
 

@@ -77,8 +77,8 @@ Namespace EntityTranslators
             Dim ser = New FMCheckBookDetail
 
             ' Both flags are copied so the service side can tell an insert from an update.
-            CType(ser, Services.Base.BusinessObjects.WICBusinessObject).isNew = CType(value, cWICBusinessObject).isNew
-            CType(ser, Services.Base.BusinessObjects.WICBusinessObject).isChanged = CType(value, cWICBusinessObject).isChanged
+            CType(ser, TALMEBEX.Services.Base.BusinessObjects.WICBusinessObject).isNew = CType(value, cWICBusinessObject).isNew
+            CType(ser, TALMEBEX.Services.Base.BusinessObjects.WICBusinessObject).isChanged = CType(value, cWICBusinessObject).isChanged
 
             ser.ID = value.ID
             ser.FMCB_ID = value.FMCB_ID

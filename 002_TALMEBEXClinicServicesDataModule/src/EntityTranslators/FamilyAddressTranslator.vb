@@ -11,7 +11,7 @@ Namespace EntityTranslators
     ''' recorded for change tracking.
     ''' </summary>
     Public Class FamilyAddressTranslator
-        Inherits EntityMapperTranslator(Of cFamilyAddress, Services.ClinicServices.BusinessObjects.FamilyAddress)
+        Inherits EntityMapperTranslator(Of cFamilyAddress, TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyAddress)
         Private _stfpId As Guid
         Private _users As Dictionary(Of Guid, String)
         Sub New()
@@ -68,8 +68,8 @@ Namespace EntityTranslators
             Return usersName
         End Function
 
-        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cFamilyAddress) As Services.ClinicServices.BusinessObjects.FamilyAddress
-            Dim returnValue As New Services.ClinicServices.BusinessObjects.FamilyAddress
+        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cFamilyAddress) As TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyAddress
+            Dim returnValue As New TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyAddress
             returnValue.isNew = value.isNew
             returnValue.isChanged = value.isChanged
 
@@ -152,7 +152,7 @@ Namespace EntityTranslators
 
             Return returnValue
         End Function
-        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.FamilyAddress) As cFamilyAddress
+        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyAddress) As cFamilyAddress
             Dim returnValue As New cFamilyAddress
 
             ' Keys match the property names. The date entries hold the local-time copies so they

@@ -10,7 +10,7 @@ Namespace EntityTranslators
     ''' audit fields on save and records original values on load.
     ''' </summary>
     Public Class FamilyCarePlanTranslator
-        Inherits EntityMapperTranslator(Of cFamilyCarePlan, Services.ClinicServices.BusinessObjects.FamilyCarePlan)
+        Inherits EntityMapperTranslator(Of cFamilyCarePlan, TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyCarePlan)
         Private _stfpId As Guid
         Private _users As Dictionary(Of Guid, String)
         Sub New()
@@ -66,8 +66,8 @@ Namespace EntityTranslators
             Return usersName
         End Function
 
-        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cFamilyCarePlan) As Services.ClinicServices.BusinessObjects.FamilyCarePlan
-            Dim returnValue As New Services.ClinicServices.BusinessObjects.FamilyCarePlan
+        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cFamilyCarePlan) As TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyCarePlan
+            Dim returnValue As New TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyCarePlan
             returnValue.isNew = value.isNew
             returnValue.isChanged = value.isChanged
 
@@ -135,7 +135,7 @@ Namespace EntityTranslators
 
             Return returnValue
         End Function
-        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.FamilyCarePlan) As cFamilyCarePlan
+        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyCarePlan) As cFamilyCarePlan
             Dim returnValue As New cFamilyCarePlan
 
             ' Key names match the properties. RecordedDt is recorded as its local-time copy, the

@@ -10,7 +10,7 @@ Namespace EntityTranslators
     ''' the same audit stamping and change tracking as the other family translators.
     ''' </summary>
     Public Class FamilyClinicTranslator
-        Inherits EntityMapperTranslator(Of cFamilyClinic, Services.ClinicServices.BusinessObjects.FamilyClinic)
+        Inherits EntityMapperTranslator(Of cFamilyClinic, TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyClinic)
         Private _stfpId As Guid
         Private _users As Dictionary(Of Guid, String)
         Sub New()
@@ -64,8 +64,8 @@ Namespace EntityTranslators
             Return usersName
         End Function
 
-        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cFamilyClinic) As Services.ClinicServices.BusinessObjects.FamilyClinic
-            Dim returnValue As New Services.ClinicServices.BusinessObjects.FamilyClinic
+        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cFamilyClinic) As TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyClinic
+            Dim returnValue As New TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyClinic
             returnValue.isNew = value.isNew
             returnValue.isChanged = value.isChanged
 
@@ -118,7 +118,7 @@ Namespace EntityTranslators
 
             Return returnValue
         End Function
-        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.FamilyClinic) As cFamilyClinic
+        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.FamilyClinic) As cFamilyClinic
             Dim returnValue As New cFamilyClinic
 
             ' Date entries hold the local-time copies that the screen edits, so an unedited date

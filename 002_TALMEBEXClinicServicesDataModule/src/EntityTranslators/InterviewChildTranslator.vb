@@ -8,7 +8,6 @@ Imports TALMEBEX.Services
 Imports TALMEBEX.Services.ClinicServices
 Imports TALMEBEX.Services.ClinicServices.BusinessObjects
 Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
-Imports TALMEBEX.Infrastructure.Interface.Services.IEntityTranslatorService
 
 Namespace EntityTranslators
 

@@ -75,7 +75,7 @@ Namespace EntityTranslators
             Return value
         End Function
 
-        Protected Overrides Function BusinessToService(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cInterviewPregnant) As Services.ClinicServices.BusinessObjects.InterviewPregnant
+        Protected Overrides Function BusinessToService(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cInterviewPregnant) As TALMEBEX.Services.ClinicServices.BusinessObjects.InterviewPregnant
 
             '  map the values
             Dim serviceValue As InterviewPregnant = New InterviewPregnant()
@@ -180,7 +180,7 @@ Namespace EntityTranslators
         End Function
 
 
-        Protected Overrides Function ServiceToBusiness(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.InterviewPregnant) As [Interface].BusinessEntities.cInterviewPregnant
+        Protected Overrides Function ServiceToBusiness(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.InterviewPregnant) As [Interface].BusinessEntities.cInterviewPregnant
 
             ' create the business object
             Dim businessObject As cInterviewPregnant = New cInterviewPregnant()

@@ -55,7 +55,7 @@ Namespace EntityTranslators
         ''' The session ID is always taken from this translator or the login service, never from the
         ''' business object.
         ''' </summary>
-        Protected Overrides Function BusinessToService(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cLightBenefitFamilyDatasetEntity) As Services.ClinicServices.BusinessObjects.LightBenefitFamilyDatasetEntity
+        Protected Overrides Function BusinessToService(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As [Interface].BusinessEntities.cLightBenefitFamilyDatasetEntity) As TALMEBEX.Services.ClinicServices.BusinessObjects.LightBenefitFamilyDatasetEntity
 
             ' create the service object
             Dim serviceValue As LightBenefitFamilyDatasetEntity = New LightBenefitFamilyDatasetEntity()
@@ -71,7 +71,7 @@ Namespace EntityTranslators
 
         End Function
 
-        Protected Overrides Function ServiceToBusiness(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As Services.ClinicServices.BusinessObjects.LightBenefitFamilyDatasetEntity) As [Interface].BusinessEntities.cLightBenefitFamilyDatasetEntity
+        Protected Overrides Function ServiceToBusiness(ByVal service As Infrastructure.Interface.Services.IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.LightBenefitFamilyDatasetEntity) As [Interface].BusinessEntities.cLightBenefitFamilyDatasetEntity
 
             ' create the business object
             Dim businessObject As cLightBenefitFamilyDatasetEntity = New cLightBenefitFamilyDatasetEntity()

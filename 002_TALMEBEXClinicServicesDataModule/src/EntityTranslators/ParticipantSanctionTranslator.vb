@@ -9,7 +9,7 @@ Namespace EntityTranslators
 	''' changed it and when, and keeping the saved date offsets.
 	''' </summary>
 	Public Class ParticipantSanctionTranslator
-		Inherits EntityMapperTranslator(Of cParticipantSanction, Services.ClinicServices.BusinessObjects.ParticipantSanction)
+		Inherits EntityMapperTranslator(Of cParticipantSanction, TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantSanction)
 
 		''' <summary>
 		''' With this constructor no staff ID or user names are held, so every stamp asks the login
@@ -120,7 +120,7 @@ Namespace EntityTranslators
             Return ret
         End Function
 
-        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As Services.ClinicServices.BusinessObjects.ParticipantSanction) As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantSanction
+        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantSanction) As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantSanction
             Dim ret As New TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantSanction()
             ret.OriginalValues.Clear()
             ret.ID = value.ID

@@ -9,7 +9,7 @@ Namespace EntityTranslators
 	''' and times and keeping the saved scan offset.
 	''' </summary>
 	Public Class ParticipantScannedDocumentTranslator
-		Inherits EntityMapperTranslator(Of cParticipantScannedDocument, Services.ClinicServices.BusinessObjects.ParticipantScannedDocument)
+		Inherits EntityMapperTranslator(Of cParticipantScannedDocument, TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantScannedDocument)
 
 		''' <summary>
 		''' Without a staff ID or user list, stamps and names come from the login service when first
@@ -116,7 +116,7 @@ Namespace EntityTranslators
             Return ret
         End Function
 
-        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As Services.ClinicServices.BusinessObjects.ParticipantScannedDocument) As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantScannedDocument
+        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantScannedDocument) As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantScannedDocument
             Dim ret As New TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantScannedDocument()
             ' Originals are keyed by property name and rebuilt from the loaded values on each
             ' read.

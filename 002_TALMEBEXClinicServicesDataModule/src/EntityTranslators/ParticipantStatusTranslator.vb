@@ -9,7 +9,7 @@ Namespace EntityTranslators
 	''' it stamps only the insert, with no modify fields.
 	''' </summary>
 	Public Class ParticipantStatusTranslator
-		Inherits EntityMapperTranslator(Of cParticipantStatus, Services.ClinicServices.BusinessObjects.ParticipantStatus)
+		Inherits EntityMapperTranslator(Of cParticipantStatus, TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantStatus)
 
 		''' <summary>
 		''' No staff ID or user list: the login service supplies them on demand.
@@ -101,7 +101,7 @@ Namespace EntityTranslators
             Return ret
         End Function
 
-        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As Services.ClinicServices.BusinessObjects.ParticipantStatus) As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantStatus
+        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantStatus) As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantStatus
             Dim ret As New TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantStatus()
             ret.OriginalValues.Clear()
             ret.ID = value.ID

@@ -9,7 +9,7 @@ Namespace EntityTranslators
 	''' and keeping the saved collection offset.
 	''' </summary>
 	Public Class ParticipantSurveyTranslator
-		Inherits EntityMapperTranslator(Of cParticipantSurvey, Services.ClinicServices.BusinessObjects.ParticipantSurvey)
+		Inherits EntityMapperTranslator(Of cParticipantSurvey, TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantSurvey)
 
 		''' <summary>
 		''' Leaves staff ID and names unset, so the login service fills them when needed.
@@ -100,13 +100,13 @@ Namespace EntityTranslators
             End If
             ' Both response lists must be non-Nothing, since ToArray is called on them; deleted
             ' responses travel separately from the kept ones.
-            ret.ParticipantResponseList = service.Translate(Of Services.ClinicServices.BusinessObjects.ParticipantResponse())(value.cParticipantResponseList.ToArray())
-            ret.ParticipantResponseDeletedList = service.Translate(Of Services.ClinicServices.BusinessObjects.ParticipantResponse())(value.cParticipantResponseDeletedList.ToArray())
+            ret.ParticipantResponseList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantResponse())(value.cParticipantResponseList.ToArray())
+            ret.ParticipantResponseDeletedList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantResponse())(value.cParticipantResponseDeletedList.ToArray())
 
             Return ret
         End Function
 
-        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As Services.ClinicServices.BusinessObjects.ParticipantSurvey) As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantSurvey
+        Protected Overrides Function ServiceToBusiness(service As IEntityTranslatorService, value As TALMEBEX.Services.ClinicServices.BusinessObjects.ParticipantSurvey) As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantSurvey
             Dim ret As New TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipantSurvey()
             ret.OriginalValues.Clear()
             ret.ID = value.ID

@@ -63,7 +63,7 @@ Namespace EntityTranslators
 		End Function
 
 		Protected Overrides Function BusinessToService(service As Infrastructure.Interface.Services.IEntityTranslatorService, value As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cSFIContents) As TALMEBEX.Services.ClinicServices.BusinessObjects.SFIContents
-			Dim ret As New Services.ClinicServices.BusinessObjects.SFIContents
+			Dim ret As New TALMEBEX.Services.ClinicServices.BusinessObjects.SFIContents
 			ret.isNew = value.isNew
 			ret.isChanged = value.isChanged
 			ret.ID = value.ID

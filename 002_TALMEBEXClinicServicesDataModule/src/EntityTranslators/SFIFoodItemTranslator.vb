@@ -63,7 +63,7 @@ Namespace EntityTranslators
 		End Function
 
 		Protected Overrides Function BusinessToService(service As Infrastructure.Interface.Services.IEntityTranslatorService, value As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cSFIFoodItem) As TALMEBEX.Services.ClinicServices.BusinessObjects.SFIFoodItem
-			Dim ret As New Services.ClinicServices.BusinessObjects.SFIFoodItem
+			Dim ret As New TALMEBEX.Services.ClinicServices.BusinessObjects.SFIFoodItem
 			' isNew and isChanged travel as flags only. This translator stamps nothing.
 			ret.isNew = value.isNew
 			ret.isChanged = value.isChanged

@@ -64,7 +64,7 @@ Namespace EntityTranslators
 		End Function
 
 		Protected Overrides Function BusinessToService(service As Infrastructure.Interface.Services.IEntityTranslatorService, value As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cScannedDocument) As TALMEBEX.Services.ClinicServices.BusinessObjects.ScannedDocument
-			Dim ret As New Services.ClinicServices.BusinessObjects.ScannedDocument
+			Dim ret As New TALMEBEX.Services.ClinicServices.BusinessObjects.ScannedDocument
 			ret.isNew = value.isNew
 			ret.isChanged = value.isChanged
 			ret.ID = value.ID

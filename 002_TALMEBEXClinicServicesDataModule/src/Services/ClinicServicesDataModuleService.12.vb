@@ -24,7 +24,7 @@ Partial Public Class ClinicServicesDataModuleService
     ''' is copied once for each non-deleted row of rx's main food package that matches its PCon_ID
     ''' and month, so two matching rows give two copies.
     ''' </summary>
-    Public Sub CopyRXProdContainerMedDoc(rx As cParticipantRX, prevrx As cParticipantRX, copyDocID As Boolean)
+    Public Sub CopyRXProdContainerMedDoc(rx As cParticipantRX, prevrx As cParticipantRX, copyDocID As Boolean) Implements IClinicServicesDataModuleService.CopyRXProdContainerMedDoc
         For Each prevrxprodcon In prevrx.cParticipantRxProdContainerList
             For Each dr As DataRow In rx.RxFoodPackage.Tables(0).Rows
                 If dr.RowState <> DataRowState.Deleted Then

@@ -268,7 +268,7 @@ Namespace Services
         End Property
 
         <CLSCompliant(False)>
-        WriteOnly Property SearchSelectedFFMemberId() As Integer
+        WriteOnly Property SearchSelectedFFMemberId() As Integer Implements IClinicServicesDataModuleService.SearchSelectedFFMemberId
             Set(ByVal value As Integer)
                 _searchSelectedFFMemberId = value
             End Set

@@ -12,7 +12,7 @@ Namespace Services
 
 #Region "ClinicServicesDataModuleService Variables"
 
-        Public Overloads Property OnlineEBTModificationsMade As Boolean
+        Public Overloads Property OnlineEBTModificationsMade As Boolean Implements IClinicServicesDataModuleService.OnlineEBTModificationsMade
             Get
                 Return _onlineEBTModificationsMade
             End Get
@@ -29,7 +29,7 @@ Namespace Services
         ''' Hands out the field itself, so callers that change the list change the service's own
         ''' copy.
         ''' </summary>
-        Public ReadOnly Property IncFamilyEBTChange() As List(Of Guid)
+        Public ReadOnly Property IncFamilyEBTChange() As List(Of Guid) Implements IClinicServicesDataModuleService.IncFamilyEBTChange
             Get
                 Return _incFamilyEBTChange
             End Get

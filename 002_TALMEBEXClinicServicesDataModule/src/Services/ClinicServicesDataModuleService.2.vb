@@ -30,7 +30,7 @@ Namespace Services
         ''' Unless prorateOnly is True, it then rebuilds the family's new FI food items from all
         ''' three packages. modelName must not be Nothing, because Trim is called on it.
         ''' </summary>
-        Public Sub ProrateAndParseRxDataset(ByVal rx As cParticipantRX, ByVal rxDataset As DataSet, ByVal modelName As String, ByVal prorateOnly As Boolean)
+        Public Sub ProrateAndParseRxDataset(ByVal rx As cParticipantRX, ByVal rxDataset As DataSet, ByVal modelName As String, ByVal prorateOnly As Boolean) Implements IClinicServicesDataModuleService.ProrateAndParseRxDataset
             Dim foodRuleService As IFoodRuleService = _rootWorkItem.Services.Get(Of IFoodRuleService)(True)
             If String.IsNullOrEmpty(modelName.Trim()) = True Then
 
@@ -274,7 +274,7 @@ Namespace Services
 
         End Sub
 
-        Public Function GetScannedDocument(ByVal id As Guid) As Byte()
+        Public Function GetScannedDocument(ByVal id As Guid) As Byte() Implements IClinicServicesDataModuleService.GetScannedDocument
             Dim scannedDoc As ClinicServices.BusinessObjects.ScannedDocumentDatasetEntity = Me._service.GetScannedDocument(id)
             ' Only the first document's image is returned. Nothing is returned when the list is
             ' empty.

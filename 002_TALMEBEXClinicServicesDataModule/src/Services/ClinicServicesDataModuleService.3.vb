@@ -31,9 +31,6 @@ Namespace Services
 #End Region
 
 #Region "Event(s)"
-        Public Event ClinicServicesSaveMessageAlert As EventHandler(Of EventArgs(Of String)) Implements IClinicServicesDataModuleService.ClinicServicesSaveMessageAlert
-        Public Event BenefitFamilyDatasetEntityRefreshed As EventHandler(Of System.EventArgs) Implements IClinicServicesDataModuleService.BenefitFamilyDatasetEntityRefreshed
-        Public Event OnUpdateEBA As EventHandler(Of EventArgs(Of cBenefitFamily, Guid)) Implements IClinicServicesDataModuleService.OnUpdateEBA
 #End Region
 
 #Region "Public Method(s)"
@@ -209,6 +206,7 @@ Namespace Services
 
             ' This runs even when no save was needed, because it sits outside the
             ' CheckIfSaveNeeded block. The same is true of the EBT card step below.
+            SaveCertificationSnapshot()
             If Not Me._isEBTState Then
                 SaveManualFIs()
             End If

@@ -23,7 +23,6 @@ Namespace Services
         Implements IClinicServicesDataModuleService, IDisposable
 
 #Region "Fields"
-        Public Event BenefitFamilyDatasetEntityRefreshed As EventHandler(Of EventArgs) Implements IClinicServicesDataModuleService.BenefitFamilyDatasetEntityRefreshed
 #End Region
 
 
@@ -47,12 +46,12 @@ Namespace Services
             Else
                 ' Picks this participant's most recently inserted pregnancy with an infant born on
                 ' or before the anthro date, going by either BirthDt or OrigCondBirthDt. Both
-                ' dates must be set for the infant to count. AnthroDt must have a value here.
+                ' dates must be set for the infant to count. CollectedDt must have a value here.
                 Dim mostRecentPregnancy As cPregnancy = (From part In BenefitFamily.CurrentParticipants
-                                                              Where part.PersonId = participant.PersonId
+                                                              Where part.FMem_ID = participant.FMem_ID
                                                               From preg In part.cPregnancyList
                                                               From infBorn In preg.cInfantBornList
-                                                              Where ((Not infBorn.BirthDt Is Nothing) AndAlso (Not infBorn.OrigCondBirthDt Is Nothing) AndAlso (infBorn.BirthDt.Value.Date <= anthro.AnthroDt.Value.Date OrElse infBorn.OrigCondBirthDt.Value.Date <= anthro.AnthroDt.Value.Date))
+                                                              Where ((Not infBorn.BirthDt Is Nothing) AndAlso (Not infBorn.OrigCondBirthDt Is Nothing) AndAlso (infBorn.BirthDt.Value.Date <= anthro.CollectedDt.Value.Date OrElse infBorn.OrigCondBirthDt.Value.Date <= anthro.CollectedDt.Value.Date))
                                                               Order By preg.InsertDt Descending
                                                               Select preg Distinct).FirstOrDefault()
 
@@ -152,7 +151,7 @@ Namespace Services
                 For Each snapshotDto As cCertificationSnapshot In _certificationSnapshotDatasetEntity.cCertificationSnapshotList
 
                     If snapshotDto.CertificationStartDt.HasValue Then
-                        Dim CertificationStartDate As Date = snapshotDto.CertificationStartDt.Value
+                        Dim CertificationStartDate As DateTimeOffset = snapshotDto.CertificationStartDt.Value
 
                         ' Snapshots with a MinValue start date or without an application type are
                         ' skipped.

@@ -39,7 +39,6 @@ Partial Public Class ClinicServicesDataModuleService
 
 #Region "Private Variables"
 
-    Public Event BenefitFamilyDatasetEntityCleared As EventHandler(Of EventArgs) Implements IClinicServicesDataModuleService.BenefitFamilyDatasetEntityCleared
 
 #End Region
 
@@ -68,7 +67,7 @@ Partial Public Class ClinicServicesDataModuleService
     ''' <summary>
     ''' Returns the card without changing the cached _EBTCardDataSetEntity that SaveEBTCard saves.
     ''' </summary>
-    Public Function GetEBTCardByCardForCardActivities(ByVal cardNumber As Decimal) As cEBTCardDataSetEntity
+    Public Function GetEBTCardByCardForCardActivities(ByVal cardNumber As Decimal) As cEBTCardDataSetEntity Implements IClinicServicesDataModuleService.GetEBTCardByCardForCardActivities
 
         Dim translators As List(Of IEntityTranslator) = RegisterEBTCardDatasetTranslators()
 
@@ -86,7 +85,7 @@ Partial Public Class ClinicServicesDataModuleService
     ''' <summary>
     ''' Same as GetEBTCardByCardForCardActivities: the cached card is left unchanged.
     ''' </summary>
-    Function GetEBTCardByCardNr(ByVal cardNumber As Decimal) As cEBTCardDataSetEntity
+    Function GetEBTCardByCardNr(ByVal cardNumber As Decimal) As cEBTCardDataSetEntity Implements IClinicServicesDataModuleService.GetEBTCardByCardNr
 
         Dim translators As List(Of IEntityTranslator) = RegisterEBTCardDatasetTranslators()
 
@@ -104,7 +103,7 @@ Partial Public Class ClinicServicesDataModuleService
     ''' <summary>
     ''' Replaces the cached card that SaveEBTCard later saves.
     ''' </summary>
-    Public Sub GetEBTCardByCardNumber(ByVal cardNumber As Decimal)
+    Public Sub GetEBTCardByCardNumber(ByVal cardNumber As Decimal) Implements IClinicServicesDataModuleService.GetEBTCardByCardNumber
 
         Dim translators As List(Of IEntityTranslator) = RegisterEBTCardDatasetTranslators()
 
@@ -119,7 +118,7 @@ Partial Public Class ClinicServicesDataModuleService
     ''' <summary>
     ''' The two-number lookup also replaces the cached card.
     ''' </summary>
-    Public Sub GetEBTCardByCardNumber(ByVal cardNumber1 As Decimal, ByVal cardNumber2 As Decimal)
+    Public Sub GetEBTCardByCardNumber(ByVal cardNumber1 As Decimal, ByVal cardNumber2 As Decimal) Implements IClinicServicesDataModuleService.GetEBTCardByCardNumber
 
         Dim translators As List(Of IEntityTranslator) = RegisterEBTCardDatasetTranslators()
 
@@ -177,13 +176,13 @@ Partial Public Class ClinicServicesDataModuleService
     ''' <param name="economicUnitNumber"></param>
     ''' <returns>ClinicID if economicUnitNumber Found. Empty GUID if economicUnitNumber Not Found</returns>
     ''' <remarks></remarks>
-    Public Function GetClinicIdByEconmicUnitNumber(ByVal economicUnitNumber As Long) As Nullable(Of Guid)
+    Public Function GetClinicIdByEconmicUnitNumber(ByVal economicUnitNumber As Long) As Nullable(Of Guid) Implements IClinicServicesDataModuleService.GetClinicIdByEconmicUnitNumber
 
         Return Me._service.GetClinicIdByEconmicUnitNumber(economicUnitNumber)
 
     End Function
 
-    Public Sub ClearBenefitFamilyDataset()
+    Public Sub ClearBenefitFamilyDataset() Implements IClinicServicesDataModuleService.ClearBenefitFamilyDataset
         ' Lists are emptied in place before the reference is dropped, so anything still holding
         ' the same entity also sees it empty.
         ClearBenefitFamilyData()
@@ -246,7 +245,7 @@ Partial Public Class ClinicServicesDataModuleService
 
             ' Images are appended; AllSignatureImages is not cleared here.
             For Each sig As cSignatureImage In Me.BenefitFamily.cSignatureImageList
-                Me.BenefitFamily.AllSignatureImages.Add(New SignatureImage(sig.ID, sig.CapturedImage, sig.CaptureDt, sig.UserText,
+                Me.BenefitFamily.AllSignatureImages.Add(New Custom.SignatureImage(sig.ID, sig.CapturedImage, sig.CaptureDt, sig.UserText,
                                                    sig.PersonType, sig.FMem_ID.Value, sig.ProofofIdentityCd, sig.NoSignatureReasonCd))
             Next
             ' Newest capture first.
@@ -255,13 +254,13 @@ Partial Public Class ClinicServicesDataModuleService
 
     End Sub
 
-    Public Sub InitializeMember(ByVal member As cFamilyMember)
+    Public Sub InitializeMember(ByVal member As cFamilyMember) Implements IClinicServicesDataModuleService.InitializeMember
         If Not Me.BenefitFamily Is Nothing Then
             member.BenefitFamily = Me.BenefitFamily
         End If
     End Sub
 
-    Public Sub InitializeParticipant(ByVal participant As cParticipant, ByVal member As cFamilyMember)
+    Public Sub InitializeParticipant(ByVal participant As cParticipant, ByVal member As cFamilyMember) Implements IClinicServicesDataModuleService.InitializeParticipant
         Dim foodRuleSvc As IFoodRuleService
         If Not Me.BenefitFamily Is Nothing Then
             'initialize participant (benefitFamily,InterpreterIn,FoodService,AppointmentHistory(fullList readonly)
@@ -299,9 +298,9 @@ Partial Public Class ClinicServicesDataModuleService
                                                              InitializeParticipant(participant, Me.BenefitFamily.cFamilyMemberList.Find(Function(fm) fm.cParticipantList.Contains(participant)))
                                                          End Sub)
             ' Food packages are parsed for all participants, not only current ones, from the
-            ' family's package and item lists.
+            ' family dataset entity.
             Me.BenefitFamily.AllParticipants.ForEach(Sub(participant)
-                                                         participant.ParseFoodPackages(Me.BenefitFamily.cFoodPackageList, Me.BenefitFamily.cFoodPackageItemList)
+                                                         participant.ParseRxFoodPackage(_benefitFamilyDatasetEntity)
                                                      End Sub)
         End If
 
@@ -316,7 +315,7 @@ Partial Public Class ClinicServicesDataModuleService
         End If
     End Sub
 
-    Public Sub CheckMemberEligibility(ByVal member As cFamilyMember)
+    Public Sub CheckMemberEligibility(ByVal member As cFamilyMember) Implements IClinicServicesDataModuleService.CheckMemberEligibility
         If member.cParticipantList.Count > 0 Then
             ' Only the member's first participant is used; members with no participants are
             ' skipped.

@@ -34,7 +34,7 @@ Namespace Services
                         Case "P"
                             Dim bAssigned As Boolean = False
                             ' Get latest Exclusive BFIn from pregnant interview
-                            Dim interviewPregnant As cInterviewPregnant = participant.cInterviewPregnantList.Where(Function(item) item.RecordDtDate <= rx.RecordedDt.Date).OrderByDescending(Function(interviewPreg) interviewPreg.RecordDtDate).Select(Function(interviewPreg) interviewPreg).FirstOrDefault()
+                            Dim interviewPregnant As cInterviewPregnant = participant.cInterviewPregnantList.Where(Function(item) item.RecordDtDate <= rx.EffectiveBegDt.Date).OrderByDescending(Function(interviewPreg) interviewPreg.RecordDtDate).Select(Function(interviewPreg) interviewPreg).FirstOrDefault()
                             ' True when there is no pregnant interview on or before the recorded
                             ' date, or its exclusive flag is unset or False; only a True flag goes
                             ' on to the infant evaluation.
@@ -45,7 +45,7 @@ Namespace Services
                                     Dim list As New ClientList(Of cParticipant)
                                     Dim liInfant As IEnumerable(Of cParticipant) = From familyMember As cFamilyMember In BenefitFamily.cFamilyMemberList
                                                                                    From infant As cParticipant In familyMember.cParticipantList
-                                                                                   Where infant.IsInfant AndAlso (Not infant.PPro_ID Is Nothing)
+                                                                                   Where infant.IsInfant AndAlso (Not infant.CurrentParticipantRx?.PPro_ID Is Nothing)
                                                                                    Select infant
                                     If liInfant Is Nothing OrElse liInfant.Count = 0 Then
                                         ' Used when no infant has a profile: participants with any

@@ -82,11 +82,11 @@ Namespace Services
         ''' 1. Participant/IB Save
         ''' 2. Breastfeeding Save
         ''' </remarks>
-        <EventPublication("ClinicServicesSaveMessageAlert", PublicationScope.Global)> Public Event ClinicServicesSaveMessageAlert As EventHandler(Of TALMEBEX.Infrastructure.Interface.EventArgs(Of String))
+        <EventPublication("ClinicServicesSaveMessageAlert", PublicationScope.Global)> Public Event ClinicServicesSaveMessageAlert As EventHandler(Of TALMEBEX.Infrastructure.Interface.EventArgs(Of String)) Implements IClinicServicesDataModuleService.ClinicServicesSaveMessageAlert
 
         <EventPublication("BenefitFamilyDatasetEntityLoaded", PublicationScope.Global)> Public Event BenefitFamilyDatasetEntityLoaded As EventHandler(Of System.EventArgs)
-        <EventPublication("BenefitFamilyDatasetEntityRefreshed", PublicationScope.Global)> Public Event BenefitFamilyDatasetEntityRefreshed As EventHandler(Of System.EventArgs)
-        <EventPublication("BenefitFamilyDatasetEntityCleared", PublicationScope.Global)> Public Event BenefitFamilyDatasetEntityCleared As EventHandler(Of System.EventArgs)
+        <EventPublication("BenefitFamilyDatasetEntityRefreshed", PublicationScope.Global)> Public Event BenefitFamilyDatasetEntityRefreshed As EventHandler(Of System.EventArgs) Implements IClinicServicesDataModuleService.BenefitFamilyDatasetEntityRefreshed
+        <EventPublication("BenefitFamilyDatasetEntityCleared", PublicationScope.Global)> Public Event BenefitFamilyDatasetEntityCleared As EventHandler(Of System.EventArgs) Implements IClinicServicesDataModuleService.BenefitFamilyDatasetEntityCleared
 
         <EventPublication("RefreshFamily")> Public Event OnRefreshFamily As EventHandler(Of System.EventArgs)
         <EventPublication("SelectFamilyNode")> Public Event SelectFamilyNode As EventHandler(Of System.EventArgs)
@@ -99,7 +99,7 @@ Namespace Services
         ''' <summary>
         ''' Subscribers receive the benefit family together with a Guid.
         ''' </summary>
-        <EventPublication("UpdateEBA", PublicationScope.Global)> Public Event OnUpdateEBA As EventHandler(Of TALMEBEX.Infrastructure.Interface.EventArgs(Of cBenefitFamily, System.Guid))
+        <EventPublication("UpdateEBA", PublicationScope.Global)> Public Event OnUpdateEBA As EventHandler(Of TALMEBEX.Infrastructure.Interface.EventArgs(Of cBenefitFamily, System.Guid)) Implements IClinicServicesDataModuleService.OnUpdateEBA
 
 #End Region
 

@@ -16,6 +16,17 @@ Namespace Global.TALMEBEX.ClinicServicesDataModule.Interface.Services
     ''' </summary>
     Public Interface IClinicServicesDataModuleService
 
+        ''' <summary>
+        ''' Raised after a save or a participant retrieval when the server returned messages.
+        ''' </summary>
+        Event ClinicServicesSaveMessageAlert As EventHandler(Of TALMEBEX.Infrastructure.Interface.EventArgs(Of String))
+        Event BenefitFamilyDatasetEntityRefreshed As EventHandler(Of System.EventArgs)
+        Event BenefitFamilyDatasetEntityCleared As EventHandler(Of System.EventArgs)
+        ''' <summary>
+        ''' Raised per income family whose benefits must be updated after an online EBT change.
+        ''' </summary>
+        Event OnUpdateEBA As EventHandler(Of TALMEBEX.Infrastructure.Interface.EventArgs(Of cBenefitFamily, System.Guid))
+
         Function GetBenefitsAvailable(ByVal LA_ID As Guid?, ByVal clinicID As Guid?, ByVal stfpID As Guid?, ByVal economicUnitNumber As String) As cBenefitsAvailableDataSetEntity
         ''' <summary>
         ''' Takes the economic unit number as a Long, while GetBenefitsAvailable takes it as a
@@ -52,6 +63,7 @@ Namespace Global.TALMEBEX.ClinicServicesDataModule.Interface.Services
         Function GetEBTCardByCardNr(ByVal cardNumber As Decimal) As cEBTCardDataSetEntity
         Sub SaveEBTCard()
         Sub RefreshFamily()
+        Sub DisplayStatus(ByVal statusMessage As String)
 
         ''' <summary>
         ''' Returns the whole document as one array, so all of it is in memory at once.
@@ -63,6 +75,7 @@ Namespace Global.TALMEBEX.ClinicServicesDataModule.Interface.Services
         ''' Clears data from dataset that holds benefit family
         ''' </summary>
         Sub ClearBenefitFamilyDataset()
+        Function CloneBenefitFamilyDataSet() As cBenefitFamilyDatasetEntity
 
         Function GetLightBenefitFamily(ByVal id As Guid) As cLightBenefitFamilyDatasetEntity
         ''' <summary>
@@ -127,6 +140,12 @@ Namespace Global.TALMEBEX.ClinicServicesDataModule.Interface.Services
         Sub DetermineIssuanceDates(ByVal packageDate As DateTime, ByRef firstUseDt As DateTime, ByRef lastUseDt As DateTime)
 
         Function CreateParticipantRxs(ByVal doExtraMonth As Boolean) As Dictionary(Of String, Dictionary(Of Date, Boolean))
+        Function CreateParticipantRx(ByVal model As FoodRuleController.Interface.BusinessEntities.cModelForProfile, ByVal effectiveDate As Date, ByVal profileId As Guid) As cParticipantRX
+        Function CreateParticipantRx(ByVal foodChangeList As ClientList(Of FoodRuleController.Interface.BusinessEntities.cFoodChange), ByVal prevRx As cParticipantRX, ByVal effectiveDate As Date, ByVal profileId As Guid) As cParticipantRX
+        Sub AdjustParticipantRxDates(ByVal participant As cParticipant)
+        Function GetParticipantProfile(ByVal type As String, ByVal bfLevel As String, ByVal specialDiet As Boolean, ByVal multiples As Boolean, ByVal age As Nullable(Of Byte)) As FoodRuleController.Interface.BusinessEntities.cPProfileReadOnly
+        ReadOnly Property ProfileFallbackNeeded() As Boolean
+        Function CheckForProfileFallback(ByVal age As Integer, ByVal rx As cParticipantRX) As Integer?
         Function DetermineAmountOfFormulaInPackage(ByVal rx As cParticipantRX) As Decimal
 
         ''' <summary>

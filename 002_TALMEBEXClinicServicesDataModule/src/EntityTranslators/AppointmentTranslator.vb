@@ -1,0 +1,154 @@
+Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
+Imports TALMEBEX.Infrastructure.Interface.Services
+Imports TALMEBEX.Infrastructure.Library.EntityTranslators
+Imports TALMEBEX.LoginController.Interface.Services
+
+Namespace EntityTranslators
+    ''' <summary>
+    ''' Maps a family appointment, with its participants, both ways.
+    ''' </summary>
+    Public Class AppointmentTranslator
+        Inherits EntityMapperTranslator(Of cAppointment, TALMEBEX.Services.ClinicServices.BusinessObjects.Appointment)
+
+        Private _stfpId As Guid
+        Private _users As Dictionary(Of Guid, String)
+
+        ''' <summary>
+        ''' No staff ID or user list: the login service supplies them on demand.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal stfpId As Guid, ByVal users As Dictionary(Of Guid, String))
+            MyBase.New()
+            _stfpId = stfpId
+            _users = users
+        End Sub
+
+        Public Overridable Property StfpID() As Guid
+            Get
+                Return _stfpId
+            End Get
+            Set(ByVal value As Guid)
+                _stfpId = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' An empty ID means the logged-in staff, requested from a new login service per call.
+        ''' </summary>
+        Private Function GetStfpID() As Guid
+            Dim currentStfpID As Guid = Guid.Empty
+            If _stfpId.Equals(New Guid()) OrElse _stfpId.Equals(Guid.Empty) Then
+                Dim loginService As ILoginService = New LoginController.Services.LoginService()
+                currentStfpID = loginService.GetStfpID()
+            Else
+                currentStfpID = _stfpId
+            End If
+            Return currentStfpID
+        End Function
+
+        ''' <summary>
+        ''' Returns an empty string when the ID is unknown or names cannot be loaded; a loaded list
+        ''' is cached.
+        ''' </summary>
+        Private Function GetUserName(ByVal id As Guid) As String
+            Dim name As String = String.Empty
+            If _users Is Nothing Then
+                Dim loginService As ILoginService = New LoginController.Services.LoginService()
+                _users = loginService.GetUserNames()
+            End If
+
+            If _users IsNot Nothing AndAlso _users.ContainsKey(id) Then
+                name = _users(id)
+            End If
+            Return name
+        End Function
+
+        Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cAppointment) As TALMEBEX.Services.ClinicServices.BusinessObjects.Appointment
+            Dim ret As New TALMEBEX.Services.ClinicServices.BusinessObjects.Appointment()
+            ret.isNew = value.isNew
+            ret.isChanged = value.isChanged
+
+            ret.ID = value.ID
+            ret.BFam_ID = value.BFam_ID
+            ret.Cln_ID = value.Cln_ID
+            ret.AppointmentTypeCd = value.AppointmentTypeCd
+            ret.AppointmentStatusCd = value.AppointmentStatusCd
+            ' The saved value goes back with its original offset unless the local copy was edited.
+            If value.StartTimeAsSaved.ToLocalTime().Equals(value.StartTime) Then
+                ret.StartTime = value.StartTimeAsSaved
+            Else
+                ret.StartTime = value.StartTime
+            End If
+            ' Participants travel as their own live and deleted lists.
+            ret.AppointmentParticipantList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.AppointmentParticipant())(value.cAppointmentParticipantList.ToArray())
+            ret.AppointmentParticipantDeletedList = service.Translate(Of TALMEBEX.Services.ClinicServices.BusinessObjects.AppointmentParticipant())(value.cAppointmentParticipantDeletedList.ToArray())
+            ' Existing records keep their saved insert staff and time; new ones get the current
+            ' staff and UTC now.
+            If value.isNew Then
+                ret.InsertStfpID = GetStfpID()
+            Else
+                ret.InsertStfpID = value.InsertStfpID
+            End If
+            If value.isNew Then
+                ret.InsertDt = DateTime.UtcNow
+            Else
+                ret.InsertDt = value.InsertDt
+            End If
+            ' Modify stamps are renewed for new or changed records, in UTC.
+            If value.isChanged Or value.isNew Then
+                ret.ModifyStfpID = GetStfpID()
+            Else
+                ret.ModifyStfpID = value.ModifyStfpID
+            End If
+            If value.isChanged Or value.isNew Then
+                ret.ModifyDt = DateTime.UtcNow
+            Else
+                ret.ModifyDt = value.ModifyDt
+            End If
+            Return ret
+        End Function
+
+        Protected Overrides Function ServiceToBusiness(ByVal service As IEntityTranslatorService, ByVal value As TALMEBEX.Services.ClinicServices.BusinessObjects.Appointment) As cAppointment
+            Dim ret As New cAppointment()
+            ' Cleared first so the recorded originals are only those from this load.
+            ret.OriginalValues.Clear()
+            ret.ID = value.ID
+            ret.OriginalValues.Add("ID", value.ID)
+            ret.BFam_ID = value.BFam_ID
+            ret.OriginalValues.Add("BFam_ID", value.BFam_ID)
+            ret.Cln_ID = value.Cln_ID
+            ret.OriginalValues.Add("Cln_ID", value.Cln_ID)
+            ret.AppointmentTypeCd = value.AppointmentTypeCd
+            ret.OriginalValues.Add("AppointmentTypeCd", value.AppointmentTypeCd)
+            ret.AppointmentStatusCd = value.AppointmentStatusCd
+            ret.OriginalValues.Add("AppointmentStatusCd", value.AppointmentStatusCd)
+            ' Shown and edited in local time; the saved value is kept for the way back.
+            ret.StartTime = value.StartTime.ToLocalTime()
+            ret.StartTimeAsSaved = value.StartTime
+            ret.StartTimeDate = value.StartTime.Date
+            ret.OriginalValues.Add("StartTime", ret.StartTime)
+            Dim participantList As cAppointmentParticipant() = service.Translate(Of cAppointmentParticipant())(value.AppointmentParticipantList)
+            ret.cAppointmentParticipantList = New TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of cAppointmentParticipant)(participantList)
+            Dim participantDeletedList As cAppointmentParticipant() = service.Translate(Of cAppointmentParticipant())(value.AppointmentParticipantDeletedList)
+            ret.cAppointmentParticipantDeletedList = New TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of cAppointmentParticipant)(participantDeletedList)
+            ret.InsertStfpID = value.InsertStfpID
+            ret.OriginalValues.Add("InsertStfpID", value.InsertStfpID)
+            ret.InsertDt = value.InsertDt
+            ret.OriginalValues.Add("InsertDt", value.InsertDt)
+            ret.LocalInsertDt = value.InsertDt.ToLocalTime()
+            ret.ModifyStfpID = value.ModifyStfpID
+            ret.OriginalValues.Add("ModifyStfpID", value.ModifyStfpID)
+            ' Empty when the modifying staff id has no name in the map.
+            ret.ModifiedUserName = GetUserName(value.ModifyStfpID)
+            ret.ModifyDt = value.ModifyDt
+            ret.OriginalValues.Add("ModifyDt", value.ModifyDt)
+            ret.ModifiedDate = value.ModifyDt.ToString("MM/dd/yyyy")
+            ret.LocalModifiedDt = value.ModifyDt.ToLocalTime()
+            ret.LocalModifiedDate = value.ModifyDt.ToLocalTime().ToString("MM/dd/yyyy")
+            Return ret
+        End Function
+    End Class
+End Namespace
