@@ -257,6 +257,7 @@ Partial Public Class ClinicServicesDataModuleService
     Public Sub InitializeMember(ByVal member As cFamilyMember) Implements IClinicServicesDataModuleService.InitializeMember
         If Not Me.BenefitFamily Is Nothing Then
             member.BenefitFamily = Me.BenefitFamily
+            member.cParticipantList.ForEach(Sub(participant) participant.FamilyMember = member)
         End If
     End Sub
 
