@@ -132,7 +132,7 @@ Public MustInherit Class BaseClass_ParticipantHeader_HIE_Navigator_Form
                     ' Item1 picks the record kind: 1 or 2 is anthro and bloodwork, 8 is
                     ' pregnancy, 5 or 6 is immunization. Any other value shows no popup and no
                     ' message.
-                    Case HIEData.Item1.Equals(1), HIEData.Item1.Equals(2)
+                    Case HIEData.Item1 = 1, HIEData.Item1 = 2
                         Dim infantsBirthAnthro As DataTable = Nothing
                         Dim adultsCurrentAnthro As DataTable = Nothing
                         Dim adultsBloodWorkAnthro As DataTable = Nothing
@@ -169,7 +169,7 @@ Public MustInherit Class BaseClass_ParticipantHeader_HIE_Navigator_Form
                             InvokeHIEDisplayPopup(data)
                         End If
 
-                    Case HIEData.Item1.Equals(8)
+                    Case HIEData.Item1 = 8
 
                         Dim pregnancyData As DataTable = Nothing
                         If jsonReferencedataList("PregnancyRecords").HasValues Then
@@ -182,7 +182,7 @@ Public MustInherit Class BaseClass_ParticipantHeader_HIE_Navigator_Form
                             MessageBox.Show("There is no Pregnancy record availble from HIE provider", "HIE Data")
                         End If
 
-                    Case HIEData.Item1.Equals(5), HIEData.Item1.Equals(6)
+                    Case HIEData.Item1 = 5, HIEData.Item1 = 6
 
                         Dim immunizationData As DataTable = Nothing
                         If jsonReferencedataList("ImmunizationRecords").HasValues Then
