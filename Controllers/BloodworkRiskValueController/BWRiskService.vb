@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.IO
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 Imports TALMEBEX.BloodworkRiskValueController.Interface.BusinessEntities
 
@@ -49,15 +48,7 @@ Namespace BloodworkRiskValueController.Services
 
         Private Shared ReadOnly Property Rows() As List(Of String())
             Get
-                If _rows Is Nothing Then
-                    Dim path As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(BWRiskService).Assembly.Location), "Data", "BloodRiskValues.txt")
-                    Dim lines As New List(Of String())
-                    For Each line As String In File.ReadAllLines(path)
-                        If line.Trim.Length = 0 OrElse line.StartsWith("#") Then Continue For
-                        lines.Add(line.Split(ControlChars.Tab))
-                    Next
-                    _rows = lines
-                End If
+                If _rows Is Nothing Then _rows = ReadRows(DataFilePath("BloodRiskValues.txt"))
                 Return _rows
             End Get
         End Property

@@ -1,5 +1,3 @@
-Imports System.IO
-
 Namespace CodeController.Services
 
     ''' <summary>
@@ -31,11 +29,8 @@ Namespace CodeController.Services
         Private Shared ReadOnly Property Descriptions() As Dictionary(Of String, String)
             Get
                 If _descriptions Is Nothing Then
-                    Dim path As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(CodeService).Assembly.Location), "Data", "Codes.txt")
                     Dim table As New Dictionary(Of String, String)
-                    For Each line As String In File.ReadAllLines(path)
-                        If line.Trim.Length = 0 OrElse line.StartsWith("#") Then Continue For
-                        Dim fields() As String = line.Split(ControlChars.Tab)
+                    For Each fields() As String In ReadRows(DataFilePath("Codes.txt"))
                         table.Add(Key(Integer.Parse(fields(0)), fields(1)), fields(2).Trim)
                     Next
                     _descriptions = table

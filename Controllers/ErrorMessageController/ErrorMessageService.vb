@@ -1,4 +1,3 @@
-Imports System.IO
 Imports TALMEBEX.ErrorMessageController.Interface.BusinessEntities
 Imports TALMEBEX.ErrorMessageController.Interface.Services
 
@@ -28,11 +27,8 @@ Namespace ErrorMessageController.Services
         Private Shared ReadOnly Property Messages() As Dictionary(Of Integer, String)
             Get
                 If _messages Is Nothing Then
-                    Dim path As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(ErrorMessageService).Assembly.Location), "Data", "ErrorMessages.txt")
                     Dim table As New Dictionary(Of Integer, String)
-                    For Each line As String In File.ReadAllLines(path)
-                        If line.Trim.Length = 0 OrElse line.StartsWith("#") Then Continue For
-                        Dim fields() As String = line.Split(ControlChars.Tab)
+                    For Each fields() As String In ReadRows(DataFilePath("ErrorMessages.txt"))
                         table.Add(Integer.Parse(fields(0)), fields(1))
                     Next
                     _messages = table

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports TALMEBEX.LAClinicCountiesController.Interface.BusinessEntities
 
 Namespace LAClinicCountiesController.Services
@@ -59,11 +58,8 @@ Namespace LAClinicCountiesController.Services
         ''' The lines of a data file, split at tabs, by the id in their first field.
         ''' </summary>
         Private Shared Function ReadById(ByVal fileName As String) As Dictionary(Of Guid, String())
-            Dim path As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(LocalAgencyService).Assembly.Location), "Data", fileName)
             Dim rows As New Dictionary(Of Guid, String())
-            For Each line As String In File.ReadAllLines(path)
-                If line.Trim.Length = 0 OrElse line.StartsWith("#") Then Continue For
-                Dim fields() As String = line.Split(ControlChars.Tab)
+            For Each fields() As String In ReadRows(DataFilePath(fileName))
                 rows.Add(New Guid(fields(0)), fields)
             Next
             Return rows

@@ -1,7 +1,6 @@
 ' Stand-in for sign-in: the real client signs staff in against the state system. Here the start-up
 ' code calls LoginService.SignIn with the staff member from its settings; every LoginService then
 ' answers for that staff member and that session. Staff names come from Data\Staff.txt.
-Imports System.IO
 Imports TALMEBEX.LoginController.Interface.Services
 
 Namespace LoginController.Services
@@ -36,11 +35,8 @@ Namespace LoginController.Services
         Private Shared ReadOnly Property UserNames() As Dictionary(Of Guid, String)
             Get
                 If _userNames Is Nothing Then
-                    Dim path As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(LoginService).Assembly.Location), "Data", "Staff.txt")
                     Dim names As New Dictionary(Of Guid, String)
-                    For Each line As String In File.ReadAllLines(path)
-                        If line.Trim.Length = 0 OrElse line.StartsWith("#") Then Continue For
-                        Dim fields() As String = line.Split(ControlChars.Tab)
+                    For Each fields() As String In ReadRows(DataFilePath("Staff.txt"))
                         names.Add(New Guid(fields(0).Trim), fields(1).Trim)
                     Next
                     _userNames = names

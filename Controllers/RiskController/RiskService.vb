@@ -1,4 +1,3 @@
-Imports System.IO
 Imports TALMEBEX.RiskController.Interface.BusinessEntities
 
 Namespace RiskController.Services
@@ -26,11 +25,8 @@ Namespace RiskController.Services
         Private Shared ReadOnly Property DisplaySeqNrs() As Dictionary(Of String, Integer)
             Get
                 If _displaySeqNrs Is Nothing Then
-                    Dim path As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(RiskService).Assembly.Location), "Data", "RiskCodes.txt")
                     Dim table As New Dictionary(Of String, Integer)
-                    For Each line As String In File.ReadAllLines(path)
-                        If line.Trim.Length = 0 OrElse line.StartsWith("#") Then Continue For
-                        Dim fields() As String = line.Split(ControlChars.Tab)
+                    For Each fields() As String In ReadRows(DataFilePath("RiskCodes.txt"))
                         table.Add(fields(0).Trim, Integer.Parse(fields(1)))
                     Next
                     _displaySeqNrs = table

@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.IO
 Imports TALMEBEX.SystemParameterController.Interface.BusinessEntities
 Imports TALMEBEX.SystemParameterController.Interface.Services
 
@@ -24,7 +23,7 @@ Namespace SystemParameterController.Services
         Public Shared Property DataFilePath() As String
             Get
                 If _dataFilePath Is Nothing Then
-                    _dataFilePath = Path.Combine(Path.GetDirectoryName(GetType(SystemParameterService).Assembly.Location), "Data", "SystemParameters.txt")
+                    _dataFilePath = ControllerData.DataFilePath("SystemParameters.txt")
                 End If
                 Return _dataFilePath
             End Get
@@ -44,9 +43,7 @@ Namespace SystemParameterController.Services
             SyncLock _filesRead
                 If Not _filesRead.TryGetValue(dataFilePath, _parameters) Then
                     _parameters = New Dictionary(Of String, String())(StringComparer.OrdinalIgnoreCase)
-                    For Each line As String In File.ReadAllLines(dataFilePath)
-                        If line.Trim.Length = 0 OrElse line.StartsWith("#") Then Continue For
-                        Dim fields() As String = line.Split(ControlChars.Tab)
+                    For Each fields() As String In ReadRows(dataFilePath)
                         _parameters(fields(0).Trim) = fields
                     Next
                     _filesRead.Add(dataFilePath, _parameters)

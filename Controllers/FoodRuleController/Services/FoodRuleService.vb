@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.IO
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 Imports TALMEBEX.Infrastructure.Interface.WICExtensions
 Imports TALMEBEX.FoodRuleController.Interface.BusinessEntities
@@ -288,7 +287,7 @@ Namespace FoodRuleController.Services
             If _loaded AndAlso Not reload Then Return
 
             _categories = New List(Of cFoodCategoryReadOnly)
-            For Each f As String() In ReadRows("FoodCategories.txt")
+            For Each f As String() In ReadRows(DataFilePath("FoodCategories.txt"))
                 _categories.Add(New cFoodCategoryReadOnly With {
                     .ID = New Guid(f(0)), .CategoryNr = Byte.Parse(f(1)), .Name = f(2), .FormulaIn = f(3) = "1",
                     .MedicalFoodIn = f(4) = "1", .ExemptInfantFormulaIn = f(5) = "1", .CashValueVoucherIn = f(6) = "1",
@@ -296,7 +295,7 @@ Namespace FoodRuleController.Services
             Next
 
             _products = New List(Of cProductReadOnly)
-            For Each f As String() In ReadRows("Products.txt")
+            For Each f As String() In ReadRows(DataFilePath("Products.txt"))
                 _products.Add(New cProductReadOnly With {
                     .ID = New Guid(f(0)), .FC_ID = New Guid(f(1)), .SubCategoryNr = Short.Parse(f(2)), .Name = f(3),
                     .SubCategoryDisplayNumberAndName = Short.Parse(f(2)).ToString("000") & " " & f(3),
@@ -306,7 +305,7 @@ Namespace FoodRuleController.Services
             Next
 
             _containers = New List(Of cProdContainerReadOnly)
-            For Each f As String() In ReadRows("Containers.txt")
+            For Each f As String() In ReadRows(DataFilePath("Containers.txt"))
                 Dim container As New cProdContainerReadOnly With {
                     .ID = New Guid(f(0)), .Prod_ID = New Guid(f(1)), .FIDc = f(2),
                     .UnitsPerContainerNr = ToDecimal(f(3)).GetValueOrDefault(), .PreparedSizeNr = ToDecimal(f(4)),
@@ -318,21 +317,21 @@ Namespace FoodRuleController.Services
                 _products.Find(Function(p) p.ID = container.Prod_ID).cProdContainerReadOnlyList.Add(container)
             Next
 
-            For Each f As String() In ReadRows("Rebates.txt")
+            For Each f As String() In ReadRows(DataFilePath("Rebates.txt"))
                 Dim containerId As New Guid(f(0))
                 _containers.Find(Function(c) c.ID = containerId).cFIRebateRateROList.Add(
                     New cFIRebateRateRO With {.EffectiveDt = ToDate(f(1)), .EndDt = ToNullableDate(f(2))})
             Next
 
             _profiles = New List(Of cPProfileReadOnly)
-            For Each f As String() In ReadRows("Profiles.txt")
+            For Each f As String() In ReadRows(DataFilePath("Profiles.txt"))
                 _profiles.Add(New cPProfileReadOnly With {
                     .ID = New Guid(f(0)), .ParticipantTypeCd = f(1), .BFLevelCd = f(2),
                     .MinAgeMoNr = ToInteger(f(3)), .MaxAgeMoNr = ToInteger(f(4)), .SpecialDietIn = f(5) = "1",
                     .MultiplesIn = f(6) = "1", .CombineAverageIn = f(7) = "1", .FoodPackageSwitchIn = f(8) = "1", .Status = f(9)})
             Next
 
-            For Each f As String() In ReadRows("FoodChanges.txt")
+            For Each f As String() In ReadRows(DataFilePath("FoodChanges.txt"))
                 Dim profileId As New Guid(f(0))
                 _profiles.Find(Function(p) p.ID = profileId).cFoodChangeList.Add(New cFoodChange With {
                     .PCon_ID = New Guid(f(1)), .ChangeTypeCd = f(2), .ChangeQt = ToDecimal(f(3)).GetValueOrDefault()})
@@ -340,12 +339,12 @@ Namespace FoodRuleController.Services
 
             Dim modelsById As New Dictionary(Of Guid, ModelData)
             _models = New List(Of ModelData)
-            For Each f As String() In ReadRows("Models.txt")
+            For Each f As String() In ReadRows(DataFilePath("Models.txt"))
                 Dim data As New ModelData With {.ProfileID = New Guid(f(1)), .DefaultModelIn = f(2) = "1", .Name = f(3)}
                 modelsById.Add(New Guid(f(0)), data)
                 _models.Add(data)
             Next
-            For Each f As String() In ReadRows("ModelItems.txt")
+            For Each f As String() In ReadRows(DataFilePath("ModelItems.txt"))
                 modelsById(New Guid(f(0))).Items.Add(New KeyValuePair(Of Guid, Decimal)(New Guid(f(1)), ToDecimal(f(2)).GetValueOrDefault()))
             Next
             For Each data As ModelData In _models
@@ -354,38 +353,29 @@ Namespace FoodRuleController.Services
 
             _ruleNames = New Dictionary(Of Guid, String)
             _ruleContainers = New Dictionary(Of Guid, List(Of Guid))
-            For Each f As String() In ReadRows("FoodRules.txt")
+            For Each f As String() In ReadRows(DataFilePath("FoodRules.txt"))
                 Dim ruleId As New Guid(f(0))
                 _ruleNames.Add(ruleId, f(1))
                 _ruleContainers.Add(ruleId, f(2).Split(","c).Select(Function(id) New Guid(id)).ToList())
             Next
 
-            For Each f As String() In ReadRows("FoodRuleProducts.txt")
+            For Each f As String() In ReadRows(DataFilePath("FoodRuleProducts.txt"))
                 Dim productId As New Guid(f(1))
                 _products.Find(Function(p) p.ID = productId).cFRProdReadOnlyList.Add(
                     New cFRProdReadOnly With {.FDR_ID = New Guid(f(0)), .NutritionalEqNr = ToDecimal(f(2)).GetValueOrDefault()})
             Next
 
             _profileRules = New List(Of ProfileRuleData)
-            For Each f As String() In ReadRows("ProfileFoodRules.txt")
+            For Each f As String() In ReadRows(DataFilePath("ProfileFoodRules.txt"))
                 _profileRules.Add(New ProfileRuleData With {
                     .ProfileID = New Guid(f(0)), .FoodRuleID = New Guid(f(1)), .MaxNr = ToDecimal(f(2)).GetValueOrDefault(),
                     .Partial2Nr = ToDecimal(f(3)).GetValueOrDefault(), .Partial1Nr = ToDecimal(f(4)).GetValueOrDefault(),
                     .EffectiveDt = ToDate(f(5)), .EndDt = ToDate(f(6))})
             Next
 
-            _formulaMaximums = ReadRows("FormulaMaximums.txt").Select(Function(f) f.Select(Function(v) ToDecimal(v).GetValueOrDefault()).ToArray()).ToList()
+            _formulaMaximums = ReadRows(DataFilePath("FormulaMaximums.txt")).Select(Function(f) f.Select(Function(v) ToDecimal(v).GetValueOrDefault()).ToArray()).ToList()
             _loaded = True
         End Sub
-
-        ''' <summary>
-        ''' The fields of each data line of a file in Data\, comments and blank lines left out.
-        ''' </summary>
-        Private Shared Function ReadRows(ByVal fileName As String) As List(Of String())
-            Dim path As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(FoodRuleService).Assembly.Location), "Data", fileName)
-            Return File.ReadAllLines(path).Where(Function(line) line.Trim().Length > 0 AndAlso Not line.StartsWith("#")).
-                Select(Function(line) line.Split(ControlChars.Tab)).ToList()
-        End Function
 
         Private Shared Function ToDate(ByVal value As String) As Date
             Return Date.ParseExact(value, "yyyy-MM-dd", CultureInfo.InvariantCulture)

@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.IO
 Imports TALMEBEX.GrowthDataController.Interface.BusinessEntities
 Imports TALMEBEX.GrowthDataController.Interface.Services
 
@@ -25,11 +24,8 @@ Namespace GrowthDataController.Services
         End Function
 
         Private Shared Function ReadRows() As List(Of cGrowthData)
-            Dim path As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(GrowthDataService).Assembly.Location), "Data", "GrowthData.txt")
             Dim rows As New List(Of cGrowthData)
-            For Each line As String In File.ReadAllLines(path)
-                If line.Trim().Length = 0 OrElse line.StartsWith("#") Then Continue For
-                Dim f() As String = line.Split(ControlChars.Tab)
+            For Each f() As String In ControllerData.ReadRows(DataFilePath("GrowthData.txt"))
                 Dim row As New cGrowthData
                 row.ChartTypeCd = f(0)
                 row.SexCd = f(1)

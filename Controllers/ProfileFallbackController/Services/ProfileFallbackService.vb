@@ -1,4 +1,3 @@
-Imports System.IO
 Imports TALMEBEX.ProfileFallbackController.Interface.Services
 
 Namespace ProfileFallbackController.Services
@@ -29,13 +28,7 @@ Namespace ProfileFallbackController.Services
         End Function
 
         Private Shared Function ReadBands() As List(Of Integer())
-            Dim path As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ProfileFallbackService).Assembly.Location), "Data", "ProfileFallback.txt")
-            Dim bands As New List(Of Integer())
-            For Each line As String In File.ReadAllLines(path)
-                If line.Trim().Length = 0 OrElse line.StartsWith("#") Then Continue For
-                bands.Add(Array.ConvertAll(line.Split(ControlChars.Tab), Function(f) Integer.Parse(f)))
-            Next
-            Return bands
+            Return ReadRows(DataFilePath("ProfileFallback.txt")).ConvertAll(Function(fields) Array.ConvertAll(fields, Function(f) Integer.Parse(f)))
         End Function
 
     End Class
