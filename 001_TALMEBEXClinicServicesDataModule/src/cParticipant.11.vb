@@ -31,7 +31,7 @@ Public Function GetBFLevel(changedProfileDate As Date?, startDate As Date?, endD
   If changedProfileDate.HasValue Then
     profileDate = changedProfileDate
     'If there are no records for the date, then find the latest participant type for the record
-  ElseIf GetLatestParticipantType(startDate.Value) Is Nothing Then
+  ElseIf Not startDate.HasValue OrElse GetLatestParticipantType(startDate.Value) Is Nothing Then
     profileDate = endDate
   Else
     profileDate = startDate
@@ -76,7 +76,7 @@ Public Function GetBFLevel(changedProfileDate As Date?, startDate As Date?, endD
         ' AndAlso binds tighter than OrElse, so when _includePending is set a pending infant
         ' qualifies even if older than 12 months or certified as a child.
         If infant.MostRecentWicStatusDescription.StartsWith("Active") AndAlso
-         infant.CalculateAgeInMonths(infant.BirthDtDate, startDate.Value.Date) < 12 AndAlso
+         infant.CalculateAgeInMonths(infant.BirthDtDate, startDate.GetValueOrDefault(Date.Today).Date) < 12 AndAlso
          (Not infant.ChildCertificationIn.HasValue OrElse Not infant.ChildCertificationIn) OrElse
          (_includePending AndAlso infant.CurrentWicStatusDescription.IsEqual("Pending")) Then
 

@@ -162,11 +162,11 @@ Partial Public Class cParticipantRX
                         If creatingDataset Then
                             Dim newDrNum As DataRow = dt.NewRow()
                             CreateDataRowForContainer(newDrNum, foodItem)
-                            ' Neighbours are the other items of the same state FI, and their
-                            ' quantities go into their own F columns on this one row. Every
-                            ' neighbour position above zero must be a key of fiSeqNrs, or the
-                            ' lookup throws.
-                            Dim FINeighbors = From FIs In foodItems Where FIs.SFI_ID = foodItem.SFI_ID And FIs.ContainerID <> foodItem.ContainerID
+                            ' The items of this container in every state FI, this one
+                            ' included, put their quantities into their own F columns on this
+                            ' one row. Every position above zero must be a key of fiSeqNrs, or
+                            ' the lookup throws.
+                            Dim FINeighbors = From FIs In foodItems Where FIs.ContainerID = foodItem.ContainerID
                             If FINeighbors IsNot Nothing Then
                                 For Each fIneighbor As cFIFoodItem In FINeighbors
                                     If fIneighbor.FISeqNr > 0 Then
