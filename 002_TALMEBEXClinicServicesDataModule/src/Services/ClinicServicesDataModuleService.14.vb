@@ -98,7 +98,7 @@ Namespace Services
             ret = Nothing
             ' AndAlso keeps rx from being read unless the fallback setting is on.
             If ProfileFallbackNeeded AndAlso rx.SpecialDietIn Then
-                If rx.FIFoodItem.FirstOrDefault(Function(f) f.CategoryNr <> 21 AndAlso f.CategoryNr <> 31 Or f.CategoryNr <> 41) Is Nothing Then
+                If rx.FIFoodItem.FirstOrDefault(Function(f) f.CategoryNr <> 21 AndAlso f.CategoryNr <> 31 AndAlso f.CategoryNr <> 41) Is Nothing Then
                     Dim ageProfileFallback = _profileFallbackService.GetProfileFallback(age)
                     ' Both tuple items must be zero or more before Item2 is taken as the fallback
                     ' profile.
