@@ -45,9 +45,10 @@ Partial Public Class ClinicServicesDataModuleService
   End Sub
 
   Public Sub DeterminePremature(ByVal participant As cParticipant) Implements IClinicServicesDataModuleService.DeterminePremature
-    ' True only when both the expected and the actual birth date still equal their loaded values.
+    ' True only when both the expected and the actual birth date still equal their loaded values;
+    ' the birth date belongs to the family member, which keeps its loaded value.
     dim sameDob = NullableDTOConvertAndEquals(participant.ExpectedBirthDt, participant.OriginalValues("ExpectedBirthDt")) AndAlso
-                        NullableDTOConvertAndEquals(participant.BirthDt, participant.OriginalValues("BirthDt"))
+                        NullableDTOConvertAndEquals(participant.BirthDt, participant.FamilyMember.OriginalValues("BirthDt"))
     Dim anthroRecord = participant.BirthAnthro
     If anthroRecord IsNot Nothing Then
       ' Recalculates unless the dates are unchanged on an existing record, i.e. only for a new

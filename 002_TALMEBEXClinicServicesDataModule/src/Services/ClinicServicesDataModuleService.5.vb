@@ -33,10 +33,10 @@ Namespace Services
             ' maturity, only that the flag was not changed.
             Dim belowMaturityMeasure As Boolean = anthro.BirthMeasureIn = anthro.OriginalValues(cAnthro.BirthMeasureInProperty.Name)
 
-            ' Both the expected and the actual birth date must match their loaded values for the
-            ' stored gestation weeks to be reused.
+            ' Both the expected and the actual birth date (the family member's) must match their
+            ' loaded values for the stored gestation weeks to be reused.
             Dim dateIsUnchanged As Boolean = (participant.ExpectedBirthDt.NullableDTOConvertAndEquals(participant.OriginalValues(cParticipant.ExpectedBirthDtProperty.Name)) AndAlso _
-                participant.BirthDt.NullableDTOConvertAndEquals(participant.OriginalValues(cParticipant.BirthDtProperty.Name)))
+                participant.BirthDt.NullableDTOConvertAndEquals(participant.FamilyMember.OriginalValues(cParticipant.BirthDtProperty.Name)))
 
             ' With BirthMeasureIn off, both the premature flag and the gestation weeks are
             ' cleared, and the sub-flags below keep their prior values.

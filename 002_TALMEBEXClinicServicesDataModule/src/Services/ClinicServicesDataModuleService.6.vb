@@ -321,6 +321,8 @@ Partial Public Class ClinicServicesDataModuleService
             ' Only the member's first participant is used; members with no participants are
             ' skipped.
             Dim appl As cApplication = DirectCast(member.cParticipantList.Item(0), cParticipant).CreateApplication
+            ' The participant gets the application, so the status below reaches it.
+            member.cParticipantList.Item(0).cApplicationList.Add(appl)
 
             ' Blocks the calling thread for one second before writing the status.
             System.Threading.Thread.Sleep(1000)
