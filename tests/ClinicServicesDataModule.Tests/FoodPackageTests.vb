@@ -226,6 +226,28 @@ Public Class FoodPackageTests
     End Sub
 
     <Fact>
+    Public Sub PartiallyBreastfedInfantIsDescribedOnTheFloatingCycleOfAFamilyNeverIssued()
+        Dim service = IssuanceDateTests.CreateRootWorkItemWith("FI.FoodIssuanceCycle", "Floating").Services.Get(Of IClinicServicesDataModuleService)(True)
+        service.GetBenefitFamily(1001)
+        For Each participant In service.BenefitFamily.CurrentParticipants
+            participant.cFIList.Clear()
+            participant.cParticipantEBTIssuanceList.Clear()
+        Next
+        Dim sofia As cParticipant = service.BenefitFamily.CurrentParticipants.First(Function(p) p.FamilyMember.FFMemberID = 100102)
+        sofia.BirthDt = New DateTimeOffset(#9/1/2024#)
+        sofia.FamilyMember.BirthDtDate = #9/1/2024#
+        Dim rx As cParticipantRX = sofia.cParticipantRXList(0)
+        rx.EffectiveBegDt = #2/10/2025#
+        GivePackages(rx, 35)
+
+        service.TryAssignBFLevelDescription(sofia, rx)
+        Assert.Equal("Partial BF Within Range", rx.BFLevelDescription)
+        rx.BFLevelDescription = Nothing
+        service.AssignBFLevelDescription(sofia, rx)
+        Assert.Equal("Partial BF Within Range", rx.BFLevelDescription)
+    End Sub
+
+    <Fact>
     Public Sub PregnantRxIsDescribedOnlyForAMultifetalPregnancy()
         _service.GetBenefitFamily(1002)
         Dim linh As cParticipant = Member(100201)

@@ -63,7 +63,7 @@ Public Class IssuanceDateTests
     End Sub
 
     <Fact>
-    Public Sub FloatingCycleOfAFamilyNeverIssuedStartsOnTodaysDay()
+    Public Sub FloatingCycleOfAFamilyNeverIssuedStartsOnTodaysDayOrTheMonthsLast()
         Dim service = CreateRootWorkItemWith("FI.FoodIssuanceCycle", "Floating").Services.Get(Of IClinicServicesDataModuleService)(True)
         service.GetBenefitFamily(1001)
         For Each participant In service.BenefitFamily.CurrentParticipants
@@ -72,10 +72,10 @@ Public Class IssuanceDateTests
         Next
         Dim firstUse, lastUse As Date
 
-        service.DetermineIssuanceDates(#1/5/2025#, firstUse, lastUse)
+        service.DetermineIssuanceDates(#2/5/2025#, firstUse, lastUse)
 
-        Assert.Equal(New Date(2025, 1, Date.Today.Day), firstUse)
-        Assert.Equal(firstUse.AddDays(30), lastUse)
+        Assert.Equal(New Date(2025, 2, Math.Min(Date.Today.Day, 28)), firstUse)
+        Assert.Equal(firstUse.AddDays(27), lastUse)
     End Sub
 
 End Class

@@ -53,8 +53,8 @@ Namespace Services
             ' Package date is the cycle start on or before the Rx begin date. With floating day 15
             ' and a begin date of March 10 it becomes February 15; with a begin date of March 20
             ' it stays March 15. In calendar mode the day is 1, so it is always the first of the
-            ' begin month.
-            Dim packageDate As Date = New Date(rx.EffectiveBegDt.Year, rx.EffectiveBegDt.Month, floatingDay)
+            ' begin month. A day the begin month lacks (today's 30th in February) is its last day.
+            Dim packageDate As Date = New Date(rx.EffectiveBegDt.Year, rx.EffectiveBegDt.Month, Math.Min(floatingDay, DateTime.DaysInMonth(rx.EffectiveBegDt.Year, rx.EffectiveBegDt.Month)))
             If (floatingDay > rx.EffectiveBegDt.Day) Then
                 packageDate = packageDate.AddMonths(-1)
             End If
@@ -160,7 +160,7 @@ Namespace Services
 
                                 ' Same cycle-start rule as in GetInfantBFLevel. Both copies must
                                 ' stay in step so an infant gets the same level from either path.
-                                Dim packageDate As Date = New Date(rx.EffectiveBegDt.Year, rx.EffectiveBegDt.Month, floatingDay)
+                                Dim packageDate As Date = New Date(rx.EffectiveBegDt.Year, rx.EffectiveBegDt.Month, Math.Min(floatingDay, DateTime.DaysInMonth(rx.EffectiveBegDt.Year, rx.EffectiveBegDt.Month)))
                                 If (floatingDay > rx.EffectiveBegDt.Day) Then
                                     packageDate = packageDate.AddMonths(-1)
                                 End If
@@ -241,8 +241,9 @@ Namespace Services
 
                 Else
                     ' When the family has no floating day, today's day is used in the package
-                    ' month. Unlike the family-day branch, there is no step back one month here.
-                    dayOfTheMonth = Today.Day
+                    ' month, or its last day when the month is shorter (the 30th in February gives
+                    ' the 28th). Unlike the family-day branch, there is no step back one month here.
+                    dayOfTheMonth = Math.Min(Today.Day, DateTime.DaysInMonth(packageDate.Year, packageDate.Month))
                     firstUseDt = New Date(packageDate.Year, packageDate.Month, dayOfTheMonth)
                 End If
             End If
