@@ -3,7 +3,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.Custom
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 
 ''' <summary>
-''' Job 28: the Rx food package datasets built from a loaded family's state FIs and parsed back, their
+''' Job 28: the Rx food package datasets the family load builds from its state FIs and parsed back, their
 ''' verification against the food rules, and the proration of a package to two thirds and one third.
 ''' </summary>
 Public Class FoodPackageRxTests
@@ -12,11 +12,6 @@ Public Class FoodPackageRxTests
     Private Shared ReadOnly AnasPackage As New Dictionary(Of String, Decimal) From {
         {"0103", 5D}, {"0104", 1D}, {"0301", 1D}, {"0401", 2D}, {"0501", 3D}, {"0601", 1D}, {"0701", 1D}, {"1601", 1D}, {"1901", 47D}}
 
-    Private Shared Function BuiltRx(ByVal service As TALMEBEX.ClinicServicesDataModule.Interface.Services.IClinicServicesDataModuleService, ByVal participant As cParticipant) As cParticipantRX
-        participant.CreateRxFoodPackage(service.FIFoodItems, participant.FoodRuleService.GetFoodCategories(False, False))
-        Return participant.cParticipantRXList(0)
-    End Function
-
     Private Shared Function Suffix(ByVal id As Object) As String
         Return id.ToString().Substring(32)
     End Function
@@ -24,7 +19,7 @@ Public Class FoodPackageRxTests
     <Fact>
     Public Sub TheFullPackageHasARowPerContainerWithItsQuantityOnTheFI()
         Dim service = LoadedFamily.Load(1001)
-        Dim rx As cParticipantRX = BuiltRx(service, LoadedFamily.Participant(service, 100101))
+        Dim rx As cParticipantRX = LoadedFamily.Participant(service, 100101).cParticipantRXList(0)
 
         Dim rows = rx.RxFoodPackage.Tables(0).Rows.Cast(Of DataRow)().ToList()
         Assert.Equal(AnasPackage, rows.ToDictionary(Function(r) Suffix(r("ItemID")), Function(r) CDec(r("F1"))))
@@ -39,7 +34,7 @@ Public Class FoodPackageRxTests
     <Fact>
     Public Sub AnInfantsFormulaPackageKeepsItsCans()
         Dim service = LoadedFamily.Load(1001)
-        Dim rx As cParticipantRX = BuiltRx(service, LoadedFamily.Participant(service, 100102))
+        Dim rx As cParticipantRX = LoadedFamily.Participant(service, 100102).cParticipantRXList(0)
 
         Dim row As DataRow = rx.RxFoodPackage.Tables(0).Rows.Cast(Of DataRow)().Single()
         Assert.Equal("2101", Suffix(row("ItemID")))
@@ -52,7 +47,7 @@ Public Class FoodPackageRxTests
     Public Sub AParsedPackageGivesOneStateFIWithTheContainersQuantities()
         Dim service = LoadedFamily.Load(1001)
         Dim ana As cParticipant = LoadedFamily.Participant(service, 100101)
-        Dim rx As cParticipantRX = BuiltRx(service, ana)
+        Dim rx As cParticipantRX = ana.cParticipantRXList(0)
         Dim stateRx As cStateRx = Nothing
         Dim stateFIs As ClientList(Of cStateFI) = Nothing
         Dim foodItems As New ClientList(Of cFIFoodItem)
@@ -73,7 +68,7 @@ Public Class FoodPackageRxTests
     Public Sub VerifyFoodPackageAlertsOnAFoodOverItsRule()
         Dim service = LoadedFamily.Load(1001)
         Dim ana As cParticipant = LoadedFamily.Participant(service, 100101)
-        Dim rx As cParticipantRX = BuiltRx(service, ana)
+        Dim rx As cParticipantRX = ana.cParticipantRXList(0)
         Dim alerts As New ClientList(Of Alert)
         Assert.True(rx.VerifyExistingFoodPackage(ana, alerts, False))
         Assert.Empty(alerts)
@@ -90,7 +85,7 @@ Public Class FoodPackageRxTests
     Public Sub VerifyFoodPackageWithoutAProfileAlerts4800()
         Dim service = LoadedFamily.Load(1001)
         Dim ana As cParticipant = LoadedFamily.Participant(service, 100101)
-        Dim rx As cParticipantRX = BuiltRx(service, ana)
+        Dim rx As cParticipantRX = ana.cParticipantRXList(0)
         Dim alerts As New ClientList(Of Alert)
 
         Assert.False(rx.VerifyFoodPackage(ana, alerts, Nothing, False))
@@ -104,7 +99,7 @@ Public Class FoodPackageRxTests
     Public Sub ProrationTakesTwoThirdsOrOneThirdOfEachFood(packageAmount As Short, expected As Double())
         Dim service = LoadedFamily.Load(1001)
         Dim ana As cParticipant = LoadedFamily.Participant(service, 100101)
-        Dim rx As cParticipantRX = BuiltRx(service, ana)
+        Dim rx As cParticipantRX = ana.cParticipantRXList(0)
         Dim proration As New FoodBenefitsProration(packageAmount, ana.FoodRuleService)
         Dim rows = rx.RxFoodPackage.Tables(0).Rows.Cast(Of DataRow)().OrderBy(Function(r) Suffix(r("ItemID"))).ToList()
         For Each row As DataRow In rows

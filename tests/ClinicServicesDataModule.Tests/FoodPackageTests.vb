@@ -51,16 +51,6 @@ Public Class FoodPackageTests
         rx.OneThirdRxFoodPackage = profileModel.OneThirdRxDataset.Copy()
     End Sub
 
-    ''' <summary>
-    ''' Family 1001 with every Rx holding its profile's packages.
-    ''' </summary>
-    Private Sub LoadFamily1001WithPackages()
-        _service.GetBenefitFamily(1001)
-        For Each participant In _service.BenefitFamily.CurrentParticipants
-            participant.cParticipantRXList.ForEach(Sub(rx) GivePackages(rx, CInt(rx.PPro_ID.Value.ToString().Substring(24))))
-        Next
-    End Sub
-
     Private Shared Function Quantity(ByVal package As DataSet, ByVal containerId As Guid) As Decimal
         Return CDec(package.Tables(0).Rows.Cast(Of DataRow)().Single(Function(r) r("ItemID").Equals(containerId))("Total"))
     End Function
@@ -84,7 +74,7 @@ Public Class FoodPackageTests
     ''' Diego with an Rx of the 12 to 23 month child profile, turning 24 months in the middle of this month.
     ''' </summary>
     Private Function DiegoTurningTwo() As cParticipant
-        LoadFamily1001WithPackages()
+        _service.GetBenefitFamily(1001)
         Dim diego As cParticipant = Member(100103)
         diego.BirthDt = New DateTimeOffset(FirstOfMonth.AddMonths(-24).AddDays(14))
         diego.FamilyMember.BirthDtDate = FirstOfMonth.AddMonths(-24).AddDays(14)

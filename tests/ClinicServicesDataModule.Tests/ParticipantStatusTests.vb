@@ -197,7 +197,6 @@ Public Class ParticipantStatusTests
         Dim ana As cParticipant = LoadedFamily.Participant(service, 100101)
         Dim sofia As cParticipant = LoadedFamily.Participant(service, 100102)
         sofia.cInterviewInfantList.Add(sofia.cBreastfeedingList(0).ConvertToInterview(Of cInterviewInfant)())
-        sofia.CreateRxFoodPackage(service.FIFoodItems, sofia.FoodRuleService.GetFoodCategories(False, False))
 
         Assert.Equal("PTIN", ana.GetBFLevel(Date.Today))
         Assert.Equal("PTIN", ana.BFLevelCd)

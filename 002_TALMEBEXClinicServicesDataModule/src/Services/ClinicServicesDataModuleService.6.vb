@@ -298,10 +298,10 @@ Partial Public Class ClinicServicesDataModuleService
                                                              ' member whose participant list contains it.
                                                              InitializeParticipant(participant, Me.BenefitFamily.cFamilyMemberList.Find(Function(fm) fm.cParticipantList.Contains(participant)))
                                                          End Sub)
-            ' Food packages are parsed for all participants, not only current ones, from the
-            ' family dataset entity.
+            ' Food packages are built for all participants, not only current ones, from the
+            ' family's FI food items.
             Me.BenefitFamily.AllParticipants.ForEach(Sub(participant)
-                                                         participant.ParseRxFoodPackage(_benefitFamilyDatasetEntity)
+                                                         participant.CreateRxFoodPackage(Me.FIFoodItems, foodRuleSvc.GetFoodCategories(False, False))
                                                      End Sub)
         End If
 
