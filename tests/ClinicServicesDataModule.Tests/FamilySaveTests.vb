@@ -95,10 +95,12 @@ Public Class FamilySaveTests
         _service.SaveBenefitFamily()
         PregnancyOfAna().cBreastPumpList.Single().SIIHIssued_ID = Nothing
 
-        Dim caption As String = CloseMessageBoxShownBy(Sub() _service.SaveBenefitFamily())
+        Using box As New MessageBoxAnswerer(DialogResult.OK)
+            _service.SaveBenefitFamily()
+            Assert.Equal("Data Integrity Isssue", box.Caption)
+        End Using
         _service.GetBenefitFamily(Family1001)
 
-        Assert.Equal("Data Integrity Isssue", caption)
         Assert.Equal(issuedItem, PregnancyOfAna().cBreastPumpList.Single().SIIHIssued_ID)
     End Sub
 
@@ -191,24 +193,6 @@ Public Class FamilySaveTests
 
     Private Function PregnancyOfAna() As cPregnancy
         Return _service.BenefitFamily.cFamilyMemberList.Single(Function(m) m.FFMemberID = 100101).cParticipantList(0).cPregnancyList.Single()
-    End Function
-
-    ''' <summary>
-    ''' Runs the action and answers OK to the message box it shows; gives the box's caption (Nothing when none showed).
-    ''' </summary>
-    Private Function CloseMessageBoxShownBy(action As Action) As String
-        Dim caption As String = Nothing
-        Using timer As New Timer With {.Interval = 200}
-            AddHandler timer.Tick, Sub()
-                                       Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault()
-                                       If box Is Nothing Then Return
-                                       caption = box.Text
-                                       box.DialogResult = DialogResult.OK
-                                   End Sub
-            timer.Start()
-            action()
-        End Using
-        Return caption
     End Function
 
 End Class

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Microsoft.Practices.CompositeUI
 Imports TALMEBEX.ClinicServicesDataModule
 Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
@@ -49,37 +48,6 @@ Public Class HIEHeaderFormTests
     End Class
 
     ''' <summary>
-    ''' Answers the message box a call opens (under Mono a modal form in Application.OpenForms) and keeps its caption and text.
-    ''' </summary>
-    Private Class MessageBoxAnswer
-        Implements IDisposable
-
-        Private WithEvents _timer As New Timer() With {.Interval = 100}
-        Private ReadOnly _result As DialogResult
-        Public Caption As String
-        Public Text As String
-
-        Public Sub New(result As DialogResult)
-            _result = result
-            _timer.Start()
-        End Sub
-
-        Private Sub OnTick(sender As Object, e As EventArgs) Handles _timer.Tick
-            Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal)
-            If box IsNot Nothing Then
-                _timer.Stop()
-                Caption = box.Text
-                Text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
-                box.DialogResult = _result
-            End If
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _timer.Dispose()
-        End Sub
-    End Class
-
-    ''' <summary>
     ''' Loads family 1001, lets Ana import from HIE and opens the derived form on her.
     ''' </summary>
     Private Shared Function OpenOnAnaWithHIEConsent() As HIEImportForm
@@ -118,7 +86,7 @@ Public Class HIEHeaderFormTests
     <InlineData(5, "{""ImmunizationRecords"":[]}", "There is no Immunization record availble from HIE provider")>
     <InlineData(1, " ", "Unable to get the HIE Data")>
     Public Sub ImportWithAnErrorCodeNoRecordsOrNoAnswerShowsWhyAndOpensNoPopup(kind As Byte, answer As String, message As String)
-        Using form As HIEImportForm = OpenOnAnaWithHIEConsent(), box As New MessageBoxAnswer(DialogResult.OK)
+        Using form As HIEImportForm = OpenOnAnaWithHIEConsent(), box As New MessageBoxAnswerer(DialogResult.OK)
             form.Import(kind, answer)
 
             Assert.Equal("HIE Data", box.Caption)

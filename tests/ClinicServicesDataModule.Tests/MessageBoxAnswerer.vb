@@ -1,5 +1,8 @@
+Imports System.Reflection
+
 ''' <summary>
-''' Answers the message boxes the data service shows while it is in use, as staff would, and counts them.
+''' Answers the message boxes shown while it is in use, as staff would (under Mono a modal form in
+''' Application.OpenForms), counts them and keeps the last one's caption and text.
 ''' </summary>
 Friend NotInheritable Class MessageBoxAnswerer
     Implements IDisposable
@@ -9,6 +12,8 @@ Friend NotInheritable Class MessageBoxAnswerer
     Private _answered As Form
 
     Public Property Asked As Integer
+    Public Property Caption As String
+    Public Property Text As String
 
     Public Sub New(ByVal answer As DialogResult)
         _answer = answer
@@ -21,6 +26,8 @@ Friend NotInheritable Class MessageBoxAnswerer
         If box IsNot Nothing Then
             Asked += 1
             _answered = box
+            Caption = box.Text
+            Text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(box))
             box.DialogResult = _answer
         End If
     End Sub
