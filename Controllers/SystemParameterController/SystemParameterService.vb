@@ -32,21 +32,18 @@ Namespace SystemParameterController.Services
             End Set
         End Property
 
-        Public Sub New()
-            Me.New(DataFilePath)
-        End Sub
-
         ''' <summary>
-        ''' A service over the settings in the file given.
+        ''' A service over the settings in the file DataFilePath names; each file is read once.
         ''' </summary>
-        Public Sub New(ByVal dataFilePath As String)
+        Public Sub New()
+            Dim path As String = DataFilePath
             SyncLock _filesRead
-                If Not _filesRead.TryGetValue(dataFilePath, _parameters) Then
+                If Not _filesRead.TryGetValue(path, _parameters) Then
                     _parameters = New Dictionary(Of String, String())(StringComparer.OrdinalIgnoreCase)
-                    For Each fields() As String In ReadRows(dataFilePath)
+                    For Each fields() As String In ReadRows(path)
                         _parameters(fields(0).Trim) = fields
                     Next
-                    _filesRead.Add(dataFilePath, _parameters)
+                    _filesRead.Add(path, _parameters)
                 End If
             End SyncLock
         End Sub
