@@ -197,7 +197,7 @@ Partial Public Class cParticipant
         ' used when an anthro record is deleted from Db as part of MODIFY
         ' Use the Dictionary object to locate the appropriate Weight, Height, BMI, BMIAge, Head2PiRAge, WeightHeight entries for the specified Anthro ID
         Dim keyvaluepair As New Hashtable
-        keyvaluepair.Add("ID", anthro.ID)   ' I changed ANTHRO "ID" to AnthroID to disassociate it from the main structure ID
+        keyvaluepair.Add("AnthroID", anthro.ID)   ' I changed ANTHRO "ID" to AnthroID to disassociate it from the main structure ID
 
         ' Delete the WeightAGes list entry field
         Dim worky As WeightAge = WeightAges.FindFirstInTheList(keyvaluepair)

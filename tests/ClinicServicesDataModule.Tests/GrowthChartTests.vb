@@ -178,6 +178,41 @@ Public Class GrowthChartTests
         Assert.Contains(diego.HeightAges, Function(p) p.AnthroID = latest.ID)
     End Sub
 
+    <Fact>
+    Public Sub DeletingOneMeasurementRemovesOnlyItsPoints()
+        Dim rows As cGrowthDataReadOnlyList = Nothing
+        Dim diego As cParticipant = ChartedParticipant(1001, 100103, rows)
+        Dim latest As cAnthro = diego.CurrentAnthro
+        Dim others As Integer = diego.WeightAges.Where(Function(p) p.AnthroID <> latest.ID).Count()
+        Assert.True(others > 0)
+
+        diego.DeleteGrowthChartObjects(latest)
+
+        Assert.DoesNotContain(diego.WeightAges, Function(p) p.AnthroID = latest.ID)
+        Assert.DoesNotContain(diego.HeightAges, Function(p) p.AnthroID = latest.ID)
+        Assert.DoesNotContain(diego.WeightHeights, Function(p) p.AnthroID = latest.ID)
+        Assert.DoesNotContain(diego.BMIAges, Function(p) p.AnthroID = latest.ID)
+        Assert.Equal(others, diego.WeightAges.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AChangedGestationGivesHeightForAgeTheNewAdjustedAge()
+        Dim rootWorkItem As WorkItem = Nothing
+        Dim minh As cParticipant = LoadedFamily.Participant(LoadedFamily.Load(1002, rootWorkItem), 100202)
+        Dim growthData As IGrowthDataService = rootWorkItem.Services.Get(Of IGrowthDataService)(True)
+        minh.UpdateGrowthChartObjects(growthData)
+        Dim latest As cAnthro = minh.CurrentAnthro
+        minh.cAnthroList.First(Function(a) a.BirthMeasureIn).WeeksGestationNr = 35.2D
+
+        minh.UpdateGrowthChartObjects(latest, growthData)
+
+        Dim height As HeightAge = minh.HeightAges.First(Function(p) p.AnthroID = latest.ID)
+        Dim weight As WeightAge = minh.WeightAges.First(Function(p) p.AnthroID = latest.ID)
+        Assert.Equal(weight.AdjustedAge, height.AdjustedAge)
+        Assert.True(height.AdjustedAge < height.UnadjustedAge)
+        AssertPercentile(LmsPercentile(growthData.GetGrowthData(), "B", "M", height.AdjustedAge, height.Anthro.HeightInches.Value * InchesToCm), height.AdjustedPercentile)
+    End Sub
+
     <Theory>
     <InlineData(60.0)>
     <InlineData(20.0)>

@@ -586,8 +586,8 @@ Namespace Custom
     ''' Recomputes age and reloads chart data through the given service for the current record.
     ''' </summary>
     Public Sub UpdateGrowthData(ByVal growthser As IGrowthDataService, ByVal anhtro As cAnthro, ByVal weeksgest As Decimal)
-      Me._age = GetAge()  'calculate the new age
       Me._weeksGestation = weeksgest
+      Me._age = GetAge()  'calculate the new age
       GetChartData(growthser, Me.Anthro)
     End Sub
 
