@@ -273,12 +273,10 @@ Namespace Custom
 
         Public Overrides ReadOnly Property InaccurateMeasurement() As Boolean
             Get
-                ' Both reason codes must be non-Nothing. Otherwise the getter ends without a
-                ' Return and yields False.
-                If _anthropometric.InaccurateWeightRsnCd IsNot Nothing And _anthropometric.InaccurateHeightRsnCd IsNot Nothing Then
-                    ' True when at least one of the two reason codes has non-empty text.
-                    Return Not (_anthropometric.InaccurateWeightRsnCd.ToString = String.Empty And _anthropometric.InaccurateHeightRsnCd.ToString = String.Empty)
-                End If
+                ' A reason code that is Nothing counts as empty.
+                ' True when at least one of the two reason codes has non-empty text.
+                Return (_anthropometric.InaccurateWeightRsnCd IsNot Nothing AndAlso _anthropometric.InaccurateWeightRsnCd.ToString <> String.Empty) OrElse _
+                       (_anthropometric.InaccurateHeightRsnCd IsNot Nothing AndAlso _anthropometric.InaccurateHeightRsnCd.ToString <> String.Empty)
             End Get
         End Property
 
