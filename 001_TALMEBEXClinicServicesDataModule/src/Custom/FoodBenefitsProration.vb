@@ -58,7 +58,7 @@ Public Class FoodBenefitsProration
             Return _foodItems
         End Get
         Set(ByVal value As ClientList(Of FoodBenefitsProrationItem))
-            value = _foodItems
+            _foodItems = value
         End Set
     End Property
 
