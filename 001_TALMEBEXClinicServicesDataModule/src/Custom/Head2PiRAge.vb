@@ -51,8 +51,8 @@ Public Class Head2PiRAge
         GetChartData(growthData)
     End Sub
     ''' <summary>
-    ''' Loads rows from the service but leaves IsInfant False and _prevAnthro unset, so Datachange
-    ''' always returns "NA".
+    ''' Loads rows from the service and sets IsInfant and _prevAnthro like the list-based
+    ''' constructor.
     ''' </summary>
     Public Sub New(ByVal growthdataservice As IGrowthDataService, ByVal anthropometric As cAnthro, ByVal birthDate As Date, ByVal sexCode As String, ByVal weeksGestation As Decimal)
         _growthdataservice = growthdataservice
@@ -61,6 +61,8 @@ Public Class Head2PiRAge
         _weeksGestation = weeksGestation
         _sex = sexCode
         _age = GetAge()
+        IsInfant = (_age < 24)
+        _prevAnthro = anthropometric.PrevAnthro
         GetChartData()
     End Sub
 #End Region
