@@ -52,8 +52,7 @@ Public Class HeightAge
         GetChartData(growthData)
     End Sub
     ''' <summary>
-    ''' This path loads reference rows from the service. It never sets IsInfant, _prevAnthro or
-    ''' _growthdata, so IsInfant stays False and Datachange returns "NA".
+    ''' This path loads reference rows from the service. It does not keep them in _growthdata.
     ''' </summary>
     Public Sub New(ByVal growthdataservice As IGrowthDataService, ByVal anthropometric As cAnthro, ByVal birthDate As Date, ByVal sexCode As String, ByVal weeksGestation As Decimal)
         _growthdataservice = growthdataservice
@@ -62,6 +61,8 @@ Public Class HeightAge
         _weeksGestation = weeksGestation
         _sex = sexCode
         _age = GetAge()
+        IsInfant = _infantChart
+        _prevAnthro = anthropometric.PrevAnthro
         GetChartData()
     End Sub
     Public Property PrevAnthro As cAnthro
