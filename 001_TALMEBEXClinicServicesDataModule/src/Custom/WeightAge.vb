@@ -340,6 +340,9 @@ Namespace Custom
             cdo = GrowthDataSer.GetGrowthData()
             _anthropometric = anthropometrics
             _age = GetAge()
+            IsInfant = _infantChart
+            _prevAnthro = anthropometrics.PrevAnthro
+            _nextAnthro = anthropometrics.NextAnthro
             GetChartData(cdo)
 
         End Sub
