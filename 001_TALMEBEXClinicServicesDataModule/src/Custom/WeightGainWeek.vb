@@ -146,7 +146,7 @@ Namespace Custom
 
         Protected Overrides ReadOnly Property XValue() As Decimal
             Get
-                Return Convert.ToDecimal(_weeksGestation)
+                Return Convert.ToDecimal(_weeksGestations)
             End Get
         End Property
 
