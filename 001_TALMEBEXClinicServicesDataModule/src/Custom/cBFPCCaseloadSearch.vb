@@ -231,6 +231,8 @@ Namespace Custom
                     Else
                         _phoneno = String.Empty
                     End If
+                Else
+                    _phoneno = Nothing
                 End If
                 Return _phoneno
             End Get
