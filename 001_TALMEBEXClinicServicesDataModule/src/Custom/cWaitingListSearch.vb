@@ -74,7 +74,7 @@ Public Class cWaitingListSearch
             ' Only the text "YES", in any letter case, selects first-name-first order. Any other
             ' value gives last-name-first. The name is rebuilt from the current parts on every
             ' read.
-            If _displayName.ToUpper().Equals("YES") Then
+            If _displayName IsNot Nothing AndAlso _displayName.ToUpper().Equals("YES") Then
                 _name = _Firstname + " " + _Middlename + " " + _Lastname
                 ' The comma and suffix are added only when a suffix is present.
                 If (Not _Lastnamesuffix Is Nothing) Then _name = _name + "," + _Lastnamesuffix
