@@ -26,7 +26,7 @@ Partial Public Class cApplication
 #Region " Fields, Enums, Constants "
     Public ReadOnly Property ApplicationLocalDate As Date
         Get
-            Return _ApplicationDt.Date.ToLocalTime()
+            Return _ApplicationDt.ToLocalTime().Date
         End Get
     End Property
 
