@@ -431,9 +431,11 @@ Public Class cBFPCAssigmentSearch
         Get
             Dim _Category As String = String.Empty
             Dim _CodeService As New CodeService
-            ' ToUpper throws when _Participanttypecd is Nothing. Each read creates a new
+            ' An unset _Participanttypecd gives an empty description. Each read creates a new
             ' CodeService and looks the code up in code table 1.
-            _Category = _CodeService.GetCodeDescription(1, _Participanttypecd.ToUpper)
+            If _Participanttypecd IsNot Nothing Then
+                _Category = _CodeService.GetCodeDescription(1, _Participanttypecd.ToUpper)
+            End If
             Return _Category
         End Get
     End Property
