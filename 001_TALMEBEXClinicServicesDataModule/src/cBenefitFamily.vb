@@ -1098,9 +1098,10 @@ Public Class cBenefitFamily
                     If famClinic.EndDt.HasValue AndAlso famClinic.EndDt.Value.Date < asOfDate.Date Then
                         Continue For
                     End If
-                    ' The loop does not stop, so each match overwrites the previous one. With
-                    ' several matches, the result is the last one in descending EffectiveDt order.
+                    ' The loop stops at the first match, which is the most recent one in
+                    ' descending EffectiveDt order.
                     currFamClinic = famClinic
+                    Exit For
 
                 End If
             Next
@@ -1160,9 +1161,9 @@ Public Class cBenefitFamily
             allAppHists.AddRange(Me.cAppointmentHistoryReadOnlyList)
             allAppHists.SortList("StartTime", System.ComponentModel.ListSortDirection.Descending)
             For Each resApp As cAppointmentHistoryReadOnly In allAppHists
-                If mostRecentAppDateTime Is Nothing Then
-                    ' The threshold is taken from the first entry after the descending sort,
-                    ' before the date filter below is applied.
+                If mostRecentAppDateTime Is Nothing AndAlso resApp.StartTime <= DateTime.Now.Date Then
+                    ' The threshold is taken from the first entry after the descending sort
+                    ' that passes the date filter below.
                     mostRecentAppDateTime = resApp.StartTime.DateTime.ToLocalTime
                 End If
                 ' Only appointments that started before midnight at the start of today count. An
@@ -1803,10 +1804,9 @@ Public Class cBenefitFamily
         Dim mostRecentAppDateTime As Date? = Nothing
 
         For Each resApp As cAppointmentHistoryReadOnly In Me.cAppointmentHistoryReadOnlyList
-            ' The threshold starts from the first appointment in list order, whatever its type,
-            ' and the list is not sorted. A type "0" appointment earlier than that first entry is
-            ' never chosen.
-            If mostRecentAppDateTime Is Nothing Then
+            ' The threshold starts from the first type "0" appointment in list order, and the list
+            ' is not sorted. A type "0" appointment earlier than that first one is never chosen.
+            If mostRecentAppDateTime Is Nothing AndAlso resApp.AppointmentTypeCd.Trim = "0" Then
                 mostRecentAppDateTime = resApp.StartTime.DateTime
             End If
             ' AppointmentTypeCd must not be Nothing here, because .Trim is called on it.
