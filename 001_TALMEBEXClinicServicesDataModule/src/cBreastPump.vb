@@ -287,11 +287,11 @@ Public Class cBreastPump
                 End If
             End If
         End If
-        ' The record date is cut to a month/day/year string and parsed back before the compare, so
+        ' The record date is cut to its calendar day before the compare, so
         ' only the day counts. A disposition on the same day as the record passes; one a day
         ' earlier fails with 9097.
         If (Not _dispositiontranstypecd Is Nothing AndAlso _serhistoryRecordedDt.HasValue()) Then
-            If (_serhistoryRecordedDt.Value.Date < CDate(Me._RecordedDt.ToString("MM/dd/yyyy"))) Then
+            If (_serhistoryRecordedDt.Value.Date < Me._RecordedDt.Date) Then
                 Dim fields As New List(Of String)()
                 fields.Add("Disposition Date")
                 fields.Add("Record Date")
