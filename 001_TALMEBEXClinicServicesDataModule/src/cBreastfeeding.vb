@@ -327,7 +327,7 @@ Partial Public Class cBreastfeeding
             ' In a split pair the partner made by SplitRecordIfNeeded has no formula fields, so it
             ' fills only the other-food fields. The half that kept the formula fills only the
             ' formula fields. Fields that are not copied keep their values on the interview.
-            If Me.FormulaAmountCd Is Nothing AndAlso Me.FormulaIntroducedWeekNr Is Nothing Then
+            If Me.FormulaAmountCd Is Nothing AndAlso Me.FormulaIntroducedWeekNr Is Nothing AndAlso Me.FormulaIntroducedRegWeekNr Is Nothing Then
                 interview.BreastMilkOtherCd = Me.BreastMilkOtherCd
                 interview.OtherFoodIntroducedWeekNr = Me.OtherFoodIntroducedWeekNr
                 interview.OtherIntroducedRegWeekNr = Me.OtherIntroducedRegWeekNr
@@ -398,7 +398,7 @@ Partial Public Class cBreastfeeding
         If Me.PartnerSplitRecRef IsNot Nothing Then
             ' Same split rule as the infant conversion: with no formula amount and no formula
             ' week, this is the other-food half.
-            If Me.FormulaAmountCd Is Nothing AndAlso Me.FormulaIntroducedWeekNr Is Nothing Then
+            If Me.FormulaAmountCd Is Nothing AndAlso Me.FormulaIntroducedWeekNr Is Nothing AndAlso Me.FormulaIntroducedRegWeekNr Is Nothing Then
                 interview.BreastMilkOtherCd = Me.BreastMilkOtherCd
                 interview.OtherFoodIntroducedWeekNr = Me.OtherFoodIntroducedWeekNr
                 interview.OtherIntroducedRegWeekNr = Me.OtherIntroducedRegWeekNr
