@@ -192,10 +192,9 @@ Public Class cCertificationSnapshot
     Public ReadOnly Property CertificationCategory As String
         Get
             Dim selectedvalue As String = String.Empty
-            ' Trim throws if CertificationCategoryCd is Nothing, so a code must be present
-            ' before this is read. Only "I" and "C" are mapped, case-sensitively; every other
-            ' code yields an empty string.
-            Select Case _CertificationCategoryCd.Trim
+            ' A missing CertificationCategoryCd is treated as an empty code. Only "I" and "C"
+            ' are mapped, case-sensitively; every other code yields an empty string.
+            Select Case If(_CertificationCategoryCd, String.Empty).Trim
                 Case "I"
                     selectedvalue = "Infant"
                 Case "C"
@@ -438,10 +437,10 @@ Public Class cCertificationSnapshot
     Public ReadOnly Property Bfnowval() As String
         Get
             Dim strinvalue As String = String.Empty
-            ' Trim throws if ParticipantTypeCd is Nothing; BfPrevval guards against that, this
-            ' property does not. Only participant types "C" and "I" get "Yes" or "No"; all
+            ' A missing ParticipantTypeCd is treated as an empty code, so it gives an empty
+            ' string as in BfPrevval. Only participant types "C" and "I" get "Yes" or "No"; all
             ' other types give an empty string.
-            If _ParticipantTypeCd.Trim.ToUpper = "C" Or _ParticipantTypeCd.Trim.ToUpper = "I" Then
+            If If(_ParticipantTypeCd, String.Empty).Trim.ToUpper = "C" Or If(_ParticipantTypeCd, String.Empty).Trim.ToUpper = "I" Then
                 If _BFNowIn = True Then
                     strinvalue = "Yes"
                 ElseIf _BFNowIn = False Then
