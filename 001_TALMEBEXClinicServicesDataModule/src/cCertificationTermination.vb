@@ -53,7 +53,7 @@ End Property
 
 Public ReadOnly Property RecordedLocalDate() As DateTime
 	Get
-		Return _RecordedDt.Date.ToLocalTime()
+		Return _RecordedDt.LocalDateTime.Date
 	End Get
 End Property
 
