@@ -344,6 +344,8 @@ Public Class cEBTAdjustmentTransaction
         lcEBTAdjustmentTransactionObj.ManAdjReasonCd = _ManAdjReasonCd
         lcEBTAdjustmentTransactionObj.ManAdjReason = _ManAdjReason
         lcEBTAdjustmentTransactionObj.UniqueNr = _UniqueNr
+        lcEBTAdjustmentTransactionObj.WorkstationID = _WorkstationID
+        lcEBTAdjustmentTransactionObj.InitiatingUserID = _InitiatingUserID
 
         For Each lcEBTAdjustmentFoodObj As cEBTAdjustmentFood In _cEBTAdjustmentFoodList
             lcEBTAdjustmentTransactionObj.cEBTAdjustmentFoodList.Add(lcEBTAdjustmentFoodObj.CloneMe)
