@@ -111,7 +111,7 @@ Public Class cEBTCard
     Public ReadOnly Property MostRecentCardTransaction() As cEBTCardTransaction
         Get
             Dim result As cEBTCardTransaction = Nothing
-            Dim maxDate As Nullable(Of Date) = Nothing
+            Dim maxDate As Nullable(Of DateTimeOffset) = Nothing
 
             'Sort List in descending order
             Dim cardTxList As New ClientList(Of cEBTCardTransaction)
@@ -120,16 +120,15 @@ Public Class cEBTCard
 
             For Each transaction As cEBTCardTransaction In cardTxList
                 If Not maxDate.HasValue AndAlso transaction.TransactionDt.HasValue Then
-                    maxDate = transaction.TransactionDt.Value.Date
+                    maxDate = transaction.TransactionDt.Value
                 End If
                 If transaction.TransactionDt.HasValue Then
-                    ' maxDate is cut to midnight, so every transaction on the latest day
-                    ' passes the >= test, and the one sorted last within that day becomes the
-                    ' result. Transactions without a date are skipped, and an empty list
-                    ' returns Nothing.
+                    ' maxDate keeps the full timestamp, so only a transaction at or after the
+                    ' newest one replaces the result. Transactions without a date are skipped,
+                    ' and an empty list returns Nothing.
                     If transaction.TransactionDt.Value >= maxDate.Value Then
                         result = transaction
-                        maxDate = transaction.TransactionDt.Value.Date
+                        maxDate = transaction.TransactionDt.Value
                     End If
                 End If
             Next
@@ -140,7 +139,7 @@ Public Class cEBTCard
 Public ReadOnly Property MostRecentActiveOrHotTransaction() As cEBTCardTransaction
 Get
 Dim result As cEBTCardTransaction = Nothing
-Dim maxDate As Nullable(Of Date) = Nothing
+Dim maxDate As Nullable(Of DateTimeOffset) = Nothing
 
 'Sort List in descending order
             Dim cardTxList As New ClientList(Of cEBTCardTransaction)
@@ -154,16 +153,16 @@ For Each transaction As cEBTCardTransaction In cardTxList
 		   transaction.EBTTransactionTypeCd.Trim = "REPL" OrElse _
            transaction.EBTTransactionTypeCd.Trim = "REIN" Then
 			If Not maxDate.HasValue AndAlso transaction.TransactionDt.HasValue Then
-				' Unlike MostRecentCardTransaction, maxDate is not cut to the day
-				' here, so only a transaction at or after the first matching
+				' As in MostRecentCardTransaction, maxDate keeps the full timestamp,
+				' so only a transaction at or after the first matching
 				' timestamp replaces the result. Only HOTC, SETP, REPL and REIN
 				' count, after trimming, and an empty or null code is skipped.
-				maxDate = transaction.TransactionDt.Value.DateTime
+				maxDate = transaction.TransactionDt.Value
 			End If
 			If transaction.TransactionDt.HasValue Then
 				If transaction.TransactionDt.Value >= maxDate.Value Then
 					result = transaction
-					maxDate = transaction.TransactionDt.Value.DateTime
+					maxDate = transaction.TransactionDt.Value
 				End If
 			End If
 		End If
@@ -405,7 +404,7 @@ Dim mostRecentTrans As cEBTCardTransaction = MostRecentActiveOrHotTransaction
 
             ' Is it a hot card?
             If IsAHotCard Then
-                result = MostRecentCardTransaction.HotCardReasonCd
+                result = MostRecentActiveOrHotTransaction.HotCardReasonCd
             End If
             Return result
         End Get
