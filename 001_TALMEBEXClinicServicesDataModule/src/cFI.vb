@@ -26,6 +26,7 @@ Public Class cFI
             _Cln_ID = clinicID
             _SFI_ID = SFI_ID
             _Vend_ID = vendID
+            _Part_ID = Part_ID
             _BankExtractCtr = 0
             _FISeqNr = 0   ' initialize to 0 then we increment by 1 when the first FI is created
         End If
@@ -438,12 +439,12 @@ Public Class cFI
     Public ReadOnly Property FirstUseDtDisplay() As String
         Get
             Dim rtn As String = String.Empty
-            ' FirstUseDtDate must be set whenever FirstUseDt is. The test reads one and the format
-            ' reads the other, so a missing Date form throws InvalidOperationException.
+            ' The test reads FirstUseDt. The plain Date form is shown when set, otherwise the
+            ' offset form is shown.
             If Me.FirstUseDt.HasValue Then
                 ' The "/" in a custom format is the culture's date separator, so the output can
                 ' differ from MM/dd/yyyy under other cultures.
-                rtn = Me.FirstUseDtDate.Value.ToString("MM/dd/yyyy")
+                rtn = If(Me.FirstUseDtDate.HasValue, Me.FirstUseDtDate.Value.ToString("MM/dd/yyyy"), Me.FirstUseDt.Value.ToString("MM/dd/yyyy"))
             End If
             Return rtn
         End Get
