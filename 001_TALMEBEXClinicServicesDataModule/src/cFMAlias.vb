@@ -56,7 +56,7 @@ Public Class cFMAlias
             Dim args As List(Of String) = New List(Of String)
             args.Add("Effective Date")
             results.AddResult(New WICValidationResult(args, "9001", Me, "fmAlias", Nothing, Nothing))
-        ElseIf _RecordedDt.Value = DateTime.MinValue Then
+        ElseIf _RecordedDt.Value.UtcDateTime.Date = DateTime.MinValue.Date Then
             Dim args As List(Of String) = New List(Of String)
             args.Add("Effective Date")
             results.AddResult(New WICValidationResult(args, "9001", Me, "fmAlias", Nothing, Nothing))
