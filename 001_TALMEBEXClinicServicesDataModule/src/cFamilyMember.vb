@@ -190,7 +190,7 @@ Public Class cFamilyMember
             ' only for infant ("I") or child ("C") participants whose mother participant is
             ' recorded. Special permission skips the check entirely.
             If Not BirthDtDate Is Nothing AndAlso Not BirthDt.NullableDTOConvertAndEquals(OriginalValues("BirthDt")) Then
-                If IsParticipant Then
+                If IsParticipant AndAlso CType(_cParticipantList(0), cParticipant).CurrentParticipantType IsNot Nothing Then
                     If CType(_cParticipantList(0), cParticipant).CurrentParticipantType.ParticipantTypeCD.TrimEnd = "I" OrElse CType(_cParticipantList(0), cParticipant).CurrentParticipantType.ParticipantTypeCD.TrimEnd = "C" Then
 
                         Dim momPartID As Guid
@@ -736,9 +736,13 @@ Public Class cFamilyMember
                 Next
                 ' Assumes every new approval has a later BeginDt than every saved one, so in
                 ' the descending list the new ones come first and the entry right after them
-                ' is the newest saved approval. With 2 new approvals this reads index 2. The
-                ' list must hold at least one saved approval beyond the new ones.
-                tpcd = ceList(newCount).MemberTypeCd
+                ' is the newest saved approval. With 2 new approvals this reads index 2. When
+                ' every approval is new there is no earlier type, so an empty string is returned.
+                If newCount < ceList.Count Then
+                    tpcd = ceList(newCount).MemberTypeCd
+                Else
+                    tpcd = String.Empty
+                End If
             End If
             Return tpcd
         End Get
