@@ -75,7 +75,10 @@ Public Class cFamilyReferral
             Return Me.RecordedDt.ToString("MM/dd/yyyy")
         End Get
         Set(ByVal Value As String)
-            Date.TryParse(Value, Me.RecordedDt.Date)
+            Dim parsed As Date
+            If Date.TryParse(Value, parsed) Then
+                Me.RecordedDt = New DateTimeOffset(parsed.Date.Add(Me.RecordedDt.TimeOfDay), Me.RecordedDt.Offset)
+            End If
         End Set
     End Property
     Public ReadOnly Property SignatureWarning As Boolean
