@@ -15,7 +15,7 @@ Public Class cFamilyReferralSignatureImage
 #Region " Class Members "
 
     ''' <summary>
-    ''' CloneMe does not copy this flag, so a clone starts unchecked and skips the reason check.
+    ''' CloneMe copies this flag, so a clone keeps the reason check.
     ''' </summary>
     Private _noSignatureChecked As Boolean = False
 
@@ -228,6 +228,7 @@ Public Class cFamilyReferralSignatureImage
         ClonedBusinessObject.InsertDt = Me._InsertDt
         ClonedBusinessObject.FMem_ID = Me._FMem_ID
         ClonedBusinessObject.ProofofIdentityCd = Me._ProofofIdentityCd
+        ClonedBusinessObject.NoSignatureChecked = Me._noSignatureChecked
 
         Return ClonedBusinessObject
     End Function
