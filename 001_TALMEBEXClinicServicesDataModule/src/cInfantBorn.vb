@@ -35,9 +35,9 @@ Public Class cInfantBorn
             Return _birthdate
         End Get
         Set(ByVal Value As Date)
-            ' Formats the value as month/day/year and parses it back, so the time of day is
+            ' Keeps only the date part of the value, so the time of day is
             ' dropped.
-            _birthdate = CDate(Value.ToString("MM/dd/yyyy"))
+            _birthdate = Value.Date
 
         End Set
     End Property
@@ -110,6 +110,10 @@ Public Class cInfantBorn
         temp.InsertStfpID = _InsertStfpID
 
         temp.InsertDt = _InsertDt
+
+        temp._birthdate = _birthdate
+
+        temp._fmemid = _fmemid
 
         Return temp
 
