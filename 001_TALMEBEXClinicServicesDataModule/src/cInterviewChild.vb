@@ -488,7 +488,7 @@ Public Class cInterviewChild
                         Dim clist As New List(Of String)
                         clist.Add("The age entered")
                         clist.Add("the current age for the child fed something other than Breast Milk")
-                        results.AddResult(New WICValidationResult(clist, "9562", CType(Me, Object), "Baby first fed Formula", Nothing, Nothing))
+                        results.AddResult(New WICValidationResult(clist, "9562", CType(Me, Object), "Child fed other than Breast Milk", Nothing, Nothing))
 
                     End If
                 End If
