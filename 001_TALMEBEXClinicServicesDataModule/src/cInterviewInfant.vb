@@ -468,7 +468,7 @@ Inherits InterviewEvaluation
                     keys.Add("The age entered")
                     keys.Add("the current age for the baby fed something else on a regular basis")
                     results.AddResult(New WICValidationResult(keys, "9562", Me, "Baby fed other than Breast Milk on a regular basis", Nothing, Nothing))
-                ElseIf (_OtherIntroducedWeekNr.HasValue AndAlso _OtherIntroducedRegWeekNr.Value < _OtherIntroducedWeekNr.Value) Then
+                ElseIf (_OtherFoodIntroducedWeekNr.HasValue AndAlso _OtherIntroducedRegWeekNr.Value < _OtherFoodIntroducedWeekNr.Value) Then
                     Dim keys = New List(Of String)
                     keys.Add("The age entered for the baby as to when they were fed something else on a regular basis")
                     keys.Add("the age of when they were fed something other than breast milk")
@@ -499,7 +499,7 @@ Inherits InterviewEvaluation
                     Dim keys = New List(Of String)
                     keys.Add("The age entered")
                     keys.Add("the current age for the baby when first fed formula on a regular basis")
-                    results.AddResult(New WICValidationResult(keys, "9562", Me, "Baby first fed Formula", Nothing, Nothing))
+                    results.AddResult(New WICValidationResult(keys, "9562", Me, "Baby fed Formula on a regular basis", Nothing, Nothing))
                 ElseIf _FormulaIntroducedWeekNr.HasValue AndAlso (_FormulaIntroducedRegWeekNr < _FormulaIntroducedWeekNr) Then
 
                     Dim keys = New List(Of String)
@@ -521,7 +521,7 @@ Inherits InterviewEvaluation
                         Dim keys = New List(Of String)
                         keys.Add("The age entered")
                         keys.Add("the current age for the baby stopped being fed breast milk")
-                        results.AddResult(New WICValidationResult(keys, "9562", Me, "Baby first fed Formula", Nothing, Nothing))
+                        results.AddResult(New WICValidationResult(keys, "9562", Me, "Baby Completely stopped Breastfeeding", Nothing, Nothing))
                     End If
 
                 End If
