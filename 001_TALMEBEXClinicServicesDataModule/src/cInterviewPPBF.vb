@@ -157,12 +157,12 @@ Public Class cInterviewPPBF
         End Get
         Set(ByVal Value As String)
             ' Parsing uses the current culture. Text that does not parse sets RecordedDt to
-            ' Date.MinValue instead of throwing.
+            ' DateTimeOffset.MinValue instead of throwing.
             Dim dt As Date
             If Date.TryParse(Value, dt) Then
                 RecordedDt = dt
             Else
-                RecordedDt = Date.MinValue
+                RecordedDt = DateTimeOffset.MinValue
             End If
         End Set
     End Property
