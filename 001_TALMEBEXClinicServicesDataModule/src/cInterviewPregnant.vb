@@ -907,6 +907,7 @@ Public Class cInterviewPregnant
         myClone.NoHCPIn = _NoHCPIn
         myClone.BFPreparationTextbox3 = _BFPreparationTextbox3
         myClone.TobaccoUseIn = _TobaccoUseIn
+        myClone.LastADD = _lastADD
 
         ' Each risk entry is cloned through its own CloneMe, so editing the clone's entries leaves
         ' this instance's entries as they are. The deleted list is not copied, and the clone
