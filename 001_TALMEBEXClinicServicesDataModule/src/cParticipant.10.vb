@@ -211,9 +211,9 @@ Partial Public Class cParticipant
         Dim firstAppDate As cApplication = Nothing
 
         For Each app In Me.cApplicationList
-            ' asofDate is not truncated here. A time of day on asofDate therefore excludes
+            ' asofDate is truncated here. A time of day on asofDate therefore does not exclude
             ' applications dated that same day.
-            If app.ApplicationDt.Date >= asofDate Then
+            If app.ApplicationDt.Date >= asofDate.Date Then
                 If firstAppDate Is Nothing Then
                     firstAppDate = app
                 ElseIf app.ApplicationDt.Date < firstAppDate.ApplicationDt.Date Then
