@@ -89,10 +89,10 @@ Partial Public Class cParticipant
     Public Function AnyChecksAfterDate(ByVal theDate As Nullable(Of Date)) As Hashtable
         Dim checkMonths As New Hashtable
         For Each checkItem As cFI In cFIList
-            ' theDate and every FirstUseDt must hold a value, since .Value throws
-            ' InvalidOperationException otherwise. Only calendar days are compared, so a check
+            ' theDate must hold a value, since .Value throws InvalidOperationException otherwise;
+            ' a check with no FirstUseDt is skipped. Only calendar days are compared, so a check
             ' used at any time on theDate qualifies.
-            If checkItem.FirstUseDt.Value.Date >= theDate.Value.Date Then
+            If checkItem.FirstUseDt.HasValue AndAlso checkItem.FirstUseDt.Value.Date >= theDate.Value.Date Then
                 ' A voided check does not claim its month, so a later unvoided check in that month
                 ' can still be added.
                 If Not checkItem.VoidDt.HasValue AndAlso Not checkMonths.Contains(checkItem.FirstMonthUse) Then
@@ -243,8 +243,8 @@ Partial Public Class cParticipant
         Dim transModifiedUser As String = String.Empty
         Dim transModifyDt As Date = Nothing
         Dim transModifyDate As String = String.Empty
-        ' The latest-edit values below run across each whole loop and are reset only between the
-        ' four lists. For every category, DefaultSectionName is the first entry added to
+        ' The latest-edit values below are reset for each interview. For every category,
+        ' DefaultSectionName is the first entry added to
         ' SectionList.
         For Each interviewPPBF In cInterviewPPBFList
             Dim ppbfIE As InterviewEvaluation = interviewPPBF
@@ -273,6 +273,9 @@ Partial Public Class cParticipant
                 ppbfIE.SectionList.Add("Social Environment")
             End If
             'Check the ppbf's main date for modified info
+            transModifiedUser = String.Empty
+            transModifyDt = Nothing
+            transModifyDate = String.Empty
             If interviewPPBF.ModifyDt > transModifyDt Then
                 transModifyDt = interviewPPBF.ModifyDt
                 transModifiedUser = interviewPPBF.ModifiedUserName
@@ -312,6 +315,9 @@ Partial Public Class cParticipant
             pregIE.SectionList.Add("BF Preparation")
             pregIE.SectionList.Add("Social Environment")
             'Check the pregnancy's main date for modified info
+            transModifiedUser = String.Empty
+            transModifyDt = Nothing
+            transModifyDate = String.Empty
             If interviewPregnant.ModifyDt > transModifyDt Then
                 transModifyDt = interviewPregnant.ModifyDt
                 transModifiedUser = interviewPregnant.ModifiedUserName
@@ -360,6 +366,9 @@ Partial Public Class cParticipant
             childIE.SectionList.Add("Social Environment")
 
             'Check the child interview's main date for modified info
+            transModifiedUser = String.Empty
+            transModifyDt = Nothing
+            transModifyDate = String.Empty
             If interviewChild.ModifyDt > transModifyDt Then
                 transModifyDt = interviewChild.ModifyDt
                 transModifiedUser = interviewChild.ModifiedUserName
@@ -406,6 +415,9 @@ Partial Public Class cParticipant
             InfantIE.SectionList.Add("Life Style")
             InfantIE.SectionList.Add("Mom's WIC Participation")
             'Check the infant interview's main date for modified info
+            transModifiedUser = String.Empty
+            transModifyDt = Nothing
+            transModifyDate = String.Empty
             If interviewInfant.ModifyDt > transModifyDt Then
                 transModifyDt = interviewInfant.ModifyDt
                 transModifiedUser = interviewInfant.ModifiedUserName
