@@ -450,17 +450,17 @@ Partial Public Class cParticipant
         ' Among the records that pass, the earliest LMP wins, using EffectiveDt when the LMP is
         ' missing. Ties go to the earliest InsertDt. Nothing is returned when none pass.
         Dim filteredPregnancies As IEnumerable(Of cPregnancy)
-        ' Records with no LMP always pass, whatever their EffectiveDt. Only LMP records are tested
-        ' against the range. inclusive affects only the lower bound, and afterDate is always
+        ' Records with no LMP are tested against the range by their EffectiveDt instead.
+        ' inclusive affects only the lower bound, and afterDate is always
         ' inclusive. asOfDate and afterDate are compared as passed, including any time of day.
         If inclusive Then
             filteredPregnancies = From preg As cPregnancy In cPregnancyList
-                                  Where preg.LastMenstrualPeriod Is Nothing OrElse
-                                      (preg.LastMenstrualPeriod.Value.Date >= asOfDate AndAlso preg.LastMenstrualPeriod.Value.Date <= afterDate)
+                                  Where If(preg.LastMenstrualPeriod IsNot Nothing, preg.LastMenstrualPeriod.Value.Date, preg.EffectiveDt.Date) >= asOfDate AndAlso
+                                      If(preg.LastMenstrualPeriod IsNot Nothing, preg.LastMenstrualPeriod.Value.Date, preg.EffectiveDt.Date) <= afterDate
         Else
             filteredPregnancies = From preg As cPregnancy In cPregnancyList
-                                  Where preg.LastMenstrualPeriod Is Nothing OrElse
-                                      (preg.LastMenstrualPeriod.Value.Date > asOfDate AndAlso preg.LastMenstrualPeriod.Value.Date <= afterDate)
+                                  Where If(preg.LastMenstrualPeriod IsNot Nothing, preg.LastMenstrualPeriod.Value.Date, preg.EffectiveDt.Date) > asOfDate AndAlso
+                                      If(preg.LastMenstrualPeriod IsNot Nothing, preg.LastMenstrualPeriod.Value.Date, preg.EffectiveDt.Date) <= afterDate
         End If
 
         'Change #21145 - Ordering the linq query by date and insertdt and selecting the first in the list.
