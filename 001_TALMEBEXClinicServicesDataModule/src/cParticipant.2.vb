@@ -400,7 +400,7 @@ Partial Public Class cParticipant
             Return returnList
         End Get
         Set(ByVal value As ClientList(Of Custom.WeightHeight))
-            _weightHeights = value
+            _childwtht = value
         End Set
     End Property
 
@@ -817,7 +817,7 @@ Partial Public Class cParticipant
                     If Not CalculatedEffectiveDate.HasValue Then
                         CalculatedEffectiveDate = curBFPC.RecordedDt.Date
                     End If
-                    If curBFPC.RecordedDt >= CalculatedEffectiveDate Then
+                    If CalculatedBFPC Is Nothing OrElse curBFPC.RecordedDt > CalculatedBFPC.RecordedDt Then
                         CalculatedBFPC = curBFPC
                         CalculatedEffectiveDate = curBFPC.RecordedDt.Date
                     End If
