@@ -159,9 +159,11 @@ Partial Public Class cParticipant
                 certList.SortList("CertificationEndDt", System.ComponentModel.ListSortDirection.Descending)
                 For Each certification In certList
                     ' The threshold is declared outside the application loop, so it is set
-                    ' only once, from the first certification seen. It then carries across
-                    ' applications and is raised only when a certification is accepted.
-                    If Not enddateOfthePreviousApplication.HasValue Then
+                    ' only once, from the first certification that ends before the current
+                    ' certification's StartDt (or the first one seen when there is no current
+                    ' certification). It then carries across applications and is raised only
+                    ' when a certification is accepted.
+                    If Not enddateOfthePreviousApplication.HasValue AndAlso (currentApp Is Nothing OrElse certification.CertificationEndDt < currentApp.StartDt) Then
                         enddateOfthePreviousApplication = certification.CertificationEndDt.Date
                     End If
                     ' A candidate must end on or after the threshold. When there is a current
