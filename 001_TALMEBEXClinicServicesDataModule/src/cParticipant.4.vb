@@ -22,9 +22,9 @@ Partial Public Class cParticipant
             tempBloodWorkList.AddRange(cBloodWorkList)
             tempBloodWorkList.SortList("RecordedDt", ComponentModel.ListSortDirection.Descending)
             For Each bw As cBloodWork In tempBloodWorkList
-                ' The newest by RecordedDt is the starting candidate, but its date does not
-                ' seed LUDT. LUDT is seeded from the next entry, so that entry replaces it on
-                ' a later date, or on an equal date with a later InsertDt.
+                ' The newest by RecordedDt is the starting candidate, and its date seeds
+                ' LUDT. A later entry replaces it on a later date, or on an equal date with a
+                ' later InsertDt.
                 If curBW Is Nothing Then
                     curBW = bw
                     Continue For
@@ -34,7 +34,7 @@ Partial Public Class cParticipant
                 ' collection date is used when present and RecordedDt otherwise. Value is only
                 ' read on the true branch.
                 Dim useDT As DateTimeOffset = If(useCollectionDT = bw.CollectionDt.HasValue, bw.CollectionDt.Value, bw.RecordedDt)
-                If LUDT Is Nothing Then LUDT = useDT
+                If LUDT Is Nothing Then LUDT = If(curBW.CollectionDt.HasValue, curBW.CollectionDt.Value, curBW.RecordedDt)
                 If useDT > LUDT.Value Then
                     curBW = bw
                     LUDT = useDT
@@ -58,9 +58,9 @@ Partial Public Class cParticipant
         Get
             Dim sortedList As New ClientList(Of cFMCheckBook)
             sortedList.AddRange(Me.cFMCheckBookList)
-            ' The second OrderByDescending becomes the main key. LINQ ordering is stable, so
-            ' the result is the newest InsertDt, and RecordedDt only breaks InsertDt ties.
-            Return sortedList.OrderByDescending(Function(fmcb) fmcb.RecordedDt).OrderByDescending(Function(fmcb) fmcb.InsertDt).FirstOrDefault()
+            ' RecordedDt is the main key, so the result is the newest RecordedDt, and InsertDt
+            ' only breaks RecordedDt ties.
+            Return sortedList.OrderByDescending(Function(fmcb) fmcb.RecordedDt).ThenByDescending(Function(fmcb) fmcb.InsertDt).FirstOrDefault()
 
         End Get
     End Property
@@ -101,11 +101,11 @@ Partial Public Class cParticipant
             Dim LatestDate As Date? = Nothing
 
             For Each iItem As cBloodWork In Me.cBloodWorkList
-                ' LatestDate is seeded from the first entry in list order whether or not blood
-                ' was taken, so a taken-in entry recorded before that day is never picked.
+                ' LatestDate is seeded from the first taken-in entry in list order, so a
+                ' taken-in entry recorded before that day is never picked.
                 ' RecordedDt is compared with a day value, so any time on the stored day
                 ' passes.
-                If LatestDate Is Nothing Then LatestDate = iItem.RecordedDt.Date
+                If LatestDate Is Nothing AndAlso iItem.BloodWorkTakenIn Then LatestDate = iItem.RecordedDt.Date
                 If iItem.BloodWorkTakenIn AndAlso iItem.RecordedDt >= LatestDate.Value Then
                     LatestBloodWork = iItem
                     LatestDate = iItem.RecordedDt.Date
