@@ -378,10 +378,10 @@ Partial Public Class cParticipant
             Dim result As Nullable(Of Decimal) = Nothing
 
             If Me.PrePregnancyWeightInLBs.HasValue Then
-                ' The pounds value is converted through Double with a factor of 0.45. For
-                ' example, 150 lb gives 67.5 kg, and binary rounding from Double can carry
+                ' The pounds value is converted through Double with a factor of 0.45359237. For
+                ' example, 150 lb gives about 68.04 kg, and binary rounding from Double can carry
                 ' into the Decimal.
-                result = New Decimal(Convert.ToDouble(Me.PrePregnancyWeightInLBs.Value) * 0.45)
+                result = New Decimal(Convert.ToDouble(Me.PrePregnancyWeightInLBs.Value) * 0.45359237)
             End If
 
             Return result
@@ -451,9 +451,9 @@ Partial Public Class cParticipant
             Dim result As Nullable(Of Decimal)
 
             If Me.WeightGainInLBs.HasValue Then
-                ' This uses the same 0.45 factor through Double as the pre-pregnancy weight.
-                ' For example, 20 lb gives 9 kg.
-                result = New Decimal(Convert.ToDouble(Me.WeightGainInLBs.Value) * 0.45)
+                ' This uses the same 0.45359237 factor through Double as the pre-pregnancy weight.
+                ' For example, 20 lb gives about 9.07 kg.
+                result = New Decimal(Convert.ToDouble(Me.WeightGainInLBs.Value) * 0.45359237)
             End If
 
             Return result
