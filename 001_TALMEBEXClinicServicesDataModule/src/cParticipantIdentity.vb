@@ -198,7 +198,7 @@ Partial Public Class cParticipantIdentity
 
     ''' <summary>
     ''' The setter parses with the current culture and drops the time part. Text that does not
-    ''' parse, including an empty string, gives DateTime.MinValue instead of an exception. The
+    ''' parse, including an empty string, gives DateTimeOffset.MinValue instead of an exception. The
     ''' plain DateTime becomes a DateTimeOffset using the local offset.
     ''' </summary>
     Public Property ShortDate() As String
@@ -210,7 +210,7 @@ Partial Public Class cParticipantIdentity
             If DateTime.TryParse(value, recordDt) Then
                 RecordedDt = New DateTime(recordDt.Year, recordDt.Month, recordDt.Day)
             Else
-                RecordedDt = DateTime.MinValue
+                RecordedDt = DateTimeOffset.MinValue
             End If
         End Set
     End Property
