@@ -219,6 +219,7 @@ Public Class cParticipantIdentitySignatureImage
         newObj.SPP_ID = _SPP_ID
         newObj.UserText = _UserText
         newObj.NoSignatureReasonCd = _NoSignatureReasonCd
+        newObj.NoSignatureChecked = _noSignatureChecked
         newObj.PersonType = _PersonType
         newObj.InsertStfpId = _InsertStfpId
         newObj.InsertDt = _InsertDt
