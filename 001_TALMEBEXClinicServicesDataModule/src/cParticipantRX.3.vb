@@ -476,12 +476,10 @@ Partial Public Class cParticipantRX
 
                                 'Now handle decimal based Min, Multiplier and Divisor cases
                                 If unitsIssued > 0 Then
-                                    ' AndAlso short-circuits, so once bGoodToGo is False this
-                                    ' call is skipped for every later FI column and row, and
-                                    ' VerifyDecimalBasedIssuance adds none of its alerts for
-                                    ' them. Swapping the operands would run it every time and
-                                    ' report every decimal problem.
-                                    bGoodToGo = bGoodToGo AndAlso VerifyDecimalBasedIssuance(unitsIssued, "Full", prodContainer, prod, alerts, participantID, errorService)
+                                    ' VerifyDecimalBasedIssuance runs first, so its alerts are
+                                    ' added for every FI column and row even after bGoodToGo
+                                    ' has turned False.
+                                    bGoodToGo = VerifyDecimalBasedIssuance(unitsIssued, "Full", prodContainer, prod, alerts, participantID, errorService) AndAlso bGoodToGo
                                 End If
 
                                 ' A multiplier of 1 or less is not checked. With multiplier 3,
@@ -915,8 +913,8 @@ Partial Public Class cParticipantRX
                                                  Me.EffectiveBegDt.Date.Month,
                                                  1)
                 ' endOfMonth is midnight at the start of the last day. The CreateDt comparison
-                ' below keeps the time of day, so an FI created later on the last day falls
-                ' outside the month.
+                ' below runs up to the start of the next day, so an FI created at any time on
+                ' the last day falls inside the month.
                 Dim endOfMonth As Date = beginningOfMonth.AddMonths(1).AddDays(-1)
 
                 '-----------
@@ -944,7 +942,7 @@ Partial Public Class cParticipantRX
                         'get the info on the child under one food
                         Dim anFIEbtPkgInCurMonth As cFI = (From items In part.cFIList
                                                            Where items.CreateDt >= beginningOfMonth AndAlso
-                                                                 items.CreateDt <= endOfMonth
+                                                                 items.CreateDt < endOfMonth.AddDays(1)
                                                            Order By items.CreateDt Descending
                                                            Select items).FirstOrDefault
 
