@@ -354,6 +354,9 @@ Partial Public Class cParticipantRX
                 partType = part.GetLatestParticipantType(DateTime.Now.Date)
             End If
         End If
+        If partType Is Nothing Then
+            Return Nothing
+        End If
 
         ' A "P" participant with no breastfeeding level is looked up as "NOBF".
         If partType.ParticipantTypeCD.Trim() = "P" AndAlso bfLevel.Trim() = String.Empty Then
@@ -462,6 +465,7 @@ Partial Public Class cParticipantRX
                             ' begin date set neither flag for that row.
                             If detailProducts.Count = 0 Then
                                 _bHasNonContractFormula = True
+                                _bHasContractFormula = False
                             End If
                         End If
                     End If
