@@ -114,7 +114,7 @@ Public Class cParticipantCarePlan
     ''' </summary>
     Public Property FormattedDate() As String
         Get
-            If Not _RecordedDt = Date.MinValue Then
+            If Not _RecordedDt = DateTimeOffset.MinValue Then
 
                 _rec = _RecordedDt.DateTime.ToShortDateString
             Else
