@@ -317,7 +317,7 @@ Partial Public Class cParticipantRX
                                         For Each fiSeqNrVal As Byte In fiSeqNrs.Keys
                                             If possibleCombination.ContainsKey(fiSeqNrVal) Then
                                                 Dim foodItemForSeqNwe As cFIFoodItem = possibleCombination(fiSeqNrVal)
-                                                If String.IsNullOrWhiteSpace(foodItem.OddEvenCd) Then
+                                                If String.IsNullOrWhiteSpace(foodItemForSeqNwe.OddEvenCd) Then
                                                     foodItemForSeqNwe.OddEvenCd = container.OddEvenCd
                                                 End If
                                                 foodItemForSeqNwe.DirectShipIn = container.DirectShipIn
