@@ -307,8 +307,8 @@ Partial Public Class cParticipantRX
                     ' issuance. For example, on the 10th with day 15 it gives the 15th of the
                     ' previous month.
                     If floatingfloatDayToUse > Today.Day Then
-                        floatingDtOfIssue = New Date(Today.Year, Today.Month, floatingfloatDayToUse)
-                        floatingDtOfIssue = floatingDtOfIssue.AddMonths(-1)
+                        Dim prevMonth As Date = New Date(Today.Year, Today.Month, 1).AddMonths(-1)
+                        floatingDtOfIssue = New Date(prevMonth.Year, prevMonth.Month, Math.Min(floatingfloatDayToUse, Date.DaysInMonth(prevMonth.Year, prevMonth.Month)))
                     Else
                         floatingDtOfIssue = New Date(Today.Year, Today.Month, floatingfloatDayToUse)
                     End If
