@@ -110,9 +110,15 @@ Imports Microsoft.Practices.EnterpriseLibrary.Validation.Validators
             Return Me.StartDt.ToString("MM/dd/yyyy")
         End Get
         Set(ByVal value As String)
-            ' Date.Parse uses the current culture and throws on text it cannot parse or on
+            ' Text in the getter's month-first form is read in that order; other text goes to
+            ' Date.Parse, which uses the current culture and throws on text it cannot parse or on
             ' Nothing. A parsed value of unspecified kind gets the local offset in the conversion.
-            Me.StartDt = CType(Date.Parse(value), DateTimeOffset)
+            Dim parsed As Date
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsed) Then
+                Me.StartDt = CType(parsed, DateTimeOffset)
+            Else
+                Me.StartDt = CType(Date.Parse(value), DateTimeOffset)
+            End If
         End Set
     End Property
     Public Property SanctionEndShortDate As String
@@ -120,7 +126,12 @@ Imports Microsoft.Practices.EnterpriseLibrary.Validation.Validators
             Return Me.EndDt.ToString("MM/dd/yyyy")
         End Get
         Set(ByVal value As String)
-            Me.EndDt = CType(Date.Parse(value), DateTimeOffset)
+            Dim parsed As Date
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsed) Then
+                Me.EndDt = CType(parsed, DateTimeOffset)
+            Else
+                Me.EndDt = CType(Date.Parse(value), DateTimeOffset)
+            End If
         End Set
     End Property
     ''' <summary>
@@ -312,8 +323,8 @@ Imports Microsoft.Practices.EnterpriseLibrary.Validation.Validators
     ''' </summary>
     ''' <returns>return a clone </returns>
     Public Overridable Function CloneMe() As cParticipantSanction
-        ' The nullable date fields are not copied, so the copy's NullableStartDate and
-        ' NullableEndDate read Nothing while its StartDt and EndDt hold the copied values.
+        ' The nullable date fields are copied before StartDt and EndDt, so the copied StartDt and
+        ' EndDt values are the ones kept.
         Return New cParticipantSanction With {
                      .ID = _ID,
                      .Part_ID = _Part_ID,
@@ -324,6 +335,8 @@ Imports Microsoft.Practices.EnterpriseLibrary.Validation.Validators
                      .InsertDt = _InsertDt,
                      .ModifyStfpID = _ModifyStfpID,
                      .ModifyDt = _ModifyDt,
+                     .NullableStartDate = _nullableStartDate,
+                     .NullableEndDate = _nullableEndDate,
                      .StartDt = _StartDt,
                      .StartDtAsSaved = _StartDtAsSaved,
                      .StartDtDate = _StartDtDate,
