@@ -139,12 +139,11 @@ Public Class cParticipantStatus
    End Sub
 
    ''' <summary>
-   ''' The offset is dropped first, and ToLocalTime treats the remaining Unspecified clock time
-   ''' as UTC. On a machine at UTC-5, a stored 10:00 reads back as 05:00 for any stored offset.
+   ''' The stored instant, with its offset, is converted to the machine's local clock time.
    ''' </summary>
    Public ReadOnly Property RecordedLocalDate() As DateTime
       Get
-         Return _RecordedDt.DateTime.ToLocalTime()
+         Return _RecordedDt.LocalDateTime
       End Get
    End Property
 
