@@ -95,15 +95,14 @@ Public Class cPregnancy
             sortedlist.SortList("RecordedDt", ComponentModel.ListSortDirection.Descending)
 
             ' Descending sort puts the newest contact first, and maxRecordeDt is fixed at the
-            ' start of that contact's day. Every later item recorded on the same day also
-            ' passes the >= test and replaces returnItem. So when several contacts fall on the
-            ' newest day, the one with the earliest time of day is returned. An empty list
-            ' returns Nothing.
+            ' start of that contact's day. Once returnItem is set, later items recorded on the
+            ' same day do not replace it. So when several contacts fall on the newest day, the
+            ' one with the latest time of day is returned. An empty list returns Nothing.
             For Each BFPCContact In sortedlist
                 If (maxRecordeDt Is Nothing) Then
                     maxRecordeDt = BFPCContact.RecordedDt.Date
                 End If
-                If BFPCContact.RecordedDt >= maxRecordeDt Then
+                If returnItem Is Nothing AndAlso BFPCContact.RecordedDt >= maxRecordeDt Then
                     returnItem = BFPCContact
                     maxRecordeDt = BFPCContact.RecordedDt.Date
                 End If
