@@ -35,10 +35,16 @@ Public Class cResidency
             Return Me.RecordedDt.ToString("MM/dd/yyyy")
         End Get
         Set(value As String)
-            ' Date.Parse follows the current culture's date order and throws FormatException on
-            ' text it cannot read. The parsed Date takes the local offset when it becomes a
+            ' Text in the getter's month-first form is read in that order; other text goes to
+            ' Date.Parse, which follows the current culture's date order and throws FormatException
+            ' on text it cannot read. The parsed Date takes the local offset when it becomes a
             ' DateTimeOffset.
-            Me.RecordedDt = Date.Parse(value)
+            Dim parsed As Date
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsed) Then
+                Me.RecordedDt = parsed
+            Else
+                Me.RecordedDt = Date.Parse(value)
+            End If
         End Set
     End Property
 #End Region
