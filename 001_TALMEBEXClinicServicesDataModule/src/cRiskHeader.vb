@@ -97,15 +97,14 @@ Public Class cRiskHeader
 
     ''' <summary>
     ''' Worked out once and cached. A new object always gets an empty string. For an object that is
-    ''' not new, _UpdateDt must hold a value, because reading Value on an empty Nullable throws
-    ''' InvalidOperationException.
+    ''' not new, the insert date stands in when _UpdateDt holds no value.
     ''' </summary>
     Public ReadOnly Property MyModifiedDate() As String
         Get
             If Not isNew AndAlso String.IsNullOrEmpty(_myModifiedDate) Then
                 ' ToLocalTime treats a DateTime of unspecified kind as UTC. A value already marked
                 ' Local is returned unchanged.
-                Dim dtLocalTime As DateTime = _UpdateDt.Value.ToLocalTime        'Since DB time is always in UTC
+                Dim dtLocalTime As DateTime = If(_UpdateDt, _InsertDt).ToLocalTime        'Since DB time is always in UTC
                 _myModifiedDate = dtLocalTime.ToString("MM/dd/yyyy")
                 _myModifiedUser = _updatedUserName
 
@@ -135,7 +134,7 @@ Public Class cRiskHeader
     Public ReadOnly Property MyModifiedUser() As String
         Get
             If Not isNew AndAlso String.IsNullOrEmpty(_myModifiedUser) Then
-                Dim dtLocalTime As DateTime = _UpdateDt.Value.ToLocalTime        'Since DB time is always in UTC
+                Dim dtLocalTime As DateTime = If(_UpdateDt, _InsertDt).ToLocalTime        'Since DB time is always in UTC
                 _myModifiedDate = dtLocalTime.ToString("MM/dd/yyyy")
                 _myModifiedUser = _updatedUserName
 
