@@ -187,10 +187,10 @@ Namespace EntityTranslators
             dr.LocalModifiedDate = value.ModifyDt.ToLocalTime.ToString("MM/dd/yyyy")
 
             ' RecordedDtAsSaved keeps the raw value for the comparison on save. RecordedDtDate
-            ' takes the raw value's day, which can differ from the local day.
+            ' takes the local day, matching RecordedDt.
             dr.RecordedDt = value.RecordedDt.ToLocalTime
             dr.RecordedDtAsSaved = value.RecordedDt
-            dr.RecordedDtDate = value.RecordedDt.Date
+            dr.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' The local-time value is recorded, matching what the user sees and edits.
             dr.OriginalValues.Add("RecordedDt", dr.RecordedDt)
 
