@@ -251,9 +251,8 @@ Public Class InterviewInfantTranslator
         ' is therefore shifted too.
         retVal.RecordedDt = value.RecordedDt.ToLocalTime
         retVal.RecordedDtAsSaved = value.RecordedDt
-        ' The date part is taken from the stored value, not the local one. It can therefore differ
-        ' by a day from RecordedDt.
-        retVal.RecordedDtDate = value.RecordedDt.Date
+        ' The date part is taken from the local value, so it matches the day shown by RecordedDt.
+        retVal.RecordedDtDate = retVal.RecordedDt.Date
         ' This stores the local-time RecordedDt, not the service value like the other keys. Change
         ' checks then compare against what the user sees.
         retVal.OriginalValues.Add("RecordedDt", retVal.RecordedDt)
