@@ -207,12 +207,12 @@ Namespace EntityTranslators
             ' of rounding issues which could shift that value as much as microseconds, which would cause
             ' the record to be sent back to the database even though nothing on the screen changed.
             tgt.BeginDt = value.BeginDt.ToLocalTime
-            ' BeginDtDate is cut from this UTC value, so it can name a different day than the
-            ' local BeginDt. For example, 03:00 UTC on 03/05 at UTC-5 shows as 22:00 on 03/04, but
-            ' BeginDtDate is 03/05.
+            ' BeginDtDate is cut from the local value, so it names the same day as the
+            ' local BeginDt. For example, 03:00 UTC on 03/05 at UTC-5 shows as 22:00 on 03/04, and
+            ' BeginDtDate is 03/04.
             tgt.BeginDtAsSaved = value.BeginDt
             '' BeginDtDate is for display and validation purposes.
-            tgt.BeginDtDate = value.BeginDt.Date
+            tgt.BeginDtDate = value.BeginDt.ToLocalTime.Date
             ' The baseline holds the local value, not the stored UTC one.
             tgt.OriginalValues.Add("BeginDt", tgt.BeginDt)
 
@@ -220,7 +220,7 @@ Namespace EntityTranslators
                 tgt.EndDt = value.EndDt.Value.ToLocalTime
                 tgt.EndDtAsSaved = value.EndDt
                 ' EndDtDate is for display and validation purposes.
-                tgt.EndDtDate = value.EndDt.Value.Date
+                tgt.EndDtDate = value.EndDt.Value.ToLocalTime.Date
             Else
                 tgt.EndDt = value.EndDt
                 tgt.EndDtAsSaved = value.EndDt
