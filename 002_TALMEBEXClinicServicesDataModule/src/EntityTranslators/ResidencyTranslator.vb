@@ -189,12 +189,12 @@ Namespace EntityTranslators
             ' of rounding issues which could shift that value as much as microseconds, which would cause
             ' the record to be sent back to the database even though nothing on the screen changed.
             tgt.RecordedDt = value.RecordedDt.ToLocalTime
-            ' RecordedDtDate is cut from this UTC value, so it can name a different day than the
+            ' RecordedDtDate is cut from the local value, so it names the same day as the
             ' local RecordedDt. For example, 03:00 UTC on 03/05 at UTC-5 shows as 22:00 on 03/04
-            ' but dates to 03/05.
+            ' and dates to 03/04.
             tgt.RecordedDtAsSaved = value.RecordedDt
             '' RecordedDtDate is for display and validation purposes.
-            tgt.RecordedDtDate = value.RecordedDt.Date
+            tgt.RecordedDtDate = tgt.RecordedDt.Date
             ' The baseline holds the local value, not the stored UTC one.
             tgt.OriginalValues.Add("RecordedDt", tgt.RecordedDt)
 
