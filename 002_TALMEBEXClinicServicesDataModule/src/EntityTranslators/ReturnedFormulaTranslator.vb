@@ -165,25 +165,24 @@ Namespace EntityTranslators
             ' of rounding issues which could shift that value as much as microseconds, which would cause
             ' the record to be sent back to the database even though nothing on the screen changed.
             tgt.ReturnDt = value.ReturnDt.ToLocalTime
-            ' Each Date field is cut from the UTC value, so it can name a different day than its
-            ' local counterpart. For example, 03:00 UTC on 03/05 at UTC-5 shows as 22:00 on 03/04
-            ' but dates to 03/05.
+            ' Each Date field is cut from the local value, so it names the same day as its
+            ' local counterpart.
             tgt.ReturnDtAsSaved = value.ReturnDt
             '' ReturnDtDate is for display and validation purposes.
-            tgt.ReturnDtDate = value.ReturnDt.Date
+            tgt.ReturnDtDate = tgt.ReturnDt.Date
             ' The baselines for all three dates hold local values, not the stored UTC ones.
             tgt.OriginalValues.Add("ReturnDt", tgt.ReturnDt)
 
             tgt.FirstUseDt = value.FirstUseDt.ToLocalTime
             tgt.FirstUseDtAsSaved = value.FirstUseDt
             '' FirstUseDtDate is for display and validation purposes.
-            tgt.FirstUseDtDate = value.FirstUseDt.Date
+            tgt.FirstUseDtDate = tgt.FirstUseDt.Date
             tgt.OriginalValues.Add("FirstUseDt", tgt.FirstUseDt)
 
             tgt.LastUseDt = value.LastUseDt.ToLocalTime
             tgt.LastUseDtAsSaved = value.LastUseDt
             '' LastUseDtDate is for display and validation purposes.
-            tgt.LastUseDtDate = value.LastUseDt.Date
+            tgt.LastUseDtDate = tgt.LastUseDt.Date
             tgt.OriginalValues.Add("LastUseDt", tgt.LastUseDt)
 
             Return tgt
