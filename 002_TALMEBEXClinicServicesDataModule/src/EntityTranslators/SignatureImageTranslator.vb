@@ -194,9 +194,8 @@ Namespace EntityTranslators
                 ' edit check in BusinessToService.
                 result.CaptureDt = value.CaptureDt.Value.ToLocalTime
                 result.CaptureDtAsSaved = value.CaptureDt
-                ' The date comes from the service value, so near midnight it can differ from the
-                ' local day.
-                result.CaptureDtDate = value.CaptureDt.Value.Date
+                ' The date comes from the local value, so it matches the local capture time shown.
+                result.CaptureDtDate = value.CaptureDt.Value.ToLocalTime.Date
             Else
                 result.CaptureDt = value.CaptureDt
                 result.CaptureDtAsSaved = value.CaptureDt
