@@ -242,26 +242,19 @@ Namespace Services
                                     ' expression is cleared here and rebuilt from the remaining F
                                     ' columns at the end.
                                     pkgDS.Tables(0).Columns("Total").Expression = Nothing
-                                    'trim the columns off so they can be added to the end.
-                                    Dim colList As New List(Of DataColumn)
-                                    ' Every column after this row's last filled F column is pulled
-                                    ' out and appended again later, so the new columns sit
-                                    ' directly after that last value.
-                                    Do While (lastFI + 1) <= (acti.Table.Columns.Count - 1)
-                                        colList.Add(acti.Table.Columns(lastFI + 1))
-                                        acti.Table.Columns.RemoveAt(lastFI + 1)
-                                    Loop
                                     'add the columns to be added
                                     For colCount As Integer = 1 To qtyDiff
-                                        ' Column index n is named F(n - 13), so index 14 is F1.
-                                        ' With lastFI 16 and qtyDiff 2, the new columns are F4 and
-                                        ' F5 at 17 and 18, each holding one unit.
-                                        acti.Table.Columns.Add("F" & (lastFI + colCount - 13).ToString, GetType(Byte))
+                                        ' The new columns are inserted directly after this row's
+                                        ' last filled F column, each holding one unit; the columns
+                                        ' after it move right and keep their values.
+                                        Dim newCol As DataColumn = acti.Table.Columns.Add("NewF" & colCount.ToString, GetType(Byte))
+                                        newCol.SetOrdinal(lastFI + colCount)
                                         acti(lastFI + colCount) = 1
                                     Next
-                                    'add the columns trimmed off
-                                    For Each col As DataColumn In colList
-                                        acti.Table.Columns.Add(col)
+                                    ' Column index n is named F(n - 13), so index 14 is F1. The
+                                    ' names are set right to left so no name is taken twice.
+                                    For colNum As Integer = acti.Table.Columns.Count - 1 To 14 Step -1
+                                        acti.Table.Columns(colNum).ColumnName = "F" & (colNum - 13).ToString
                                     Next
                                     'increment it the flist by the amt diff.
                                     For fCount As Integer = flist.Count - 1 To 1 Step -1
@@ -371,7 +364,7 @@ Namespace Services
                                                 Dim firstFI As Integer = 14
                                                 'change the column names in order to add the additional columns
                                                 For colNum As Integer = acti.Table.Columns.Count - 1 To firstFI Step -1
-                                                    acti.Table.Columns(colNum).ColumnName = "F" & (colNum + 1 - 13).ToString
+                                                    acti.Table.Columns(colNum).ColumnName = "F" & (colNum + Convert.ToInt32(qty) - 13).ToString
                                                 Next
                                                 'add in the additional FI columns.
                                                 For indx As Integer = 1 To Convert.ToInt32(qty)
