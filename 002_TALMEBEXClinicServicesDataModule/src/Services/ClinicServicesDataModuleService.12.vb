@@ -240,9 +240,9 @@ Partial Public Class ClinicServicesDataModuleService
                 End If
             End If
 
-            ' New Date throws when cycleDay is past the end of the current month, for example 31
-            ' in April.
-            Dim mydt As Date = New Date(Now.Year, Now.Month, cycleDay)
+            ' A cycleDay past the end of the current month is moved back to the month's last day,
+            ' for example 31 becomes 30 in April.
+            Dim mydt As Date = New Date(Now.Year, Now.Month, Math.Min(cycleDay, Date.DaysInMonth(Now.Year, Now.Month)))
             ' An extra month is added when benefits were already received in the current month, or
             ' when the caller asks for it.
             If participant.HasReceivedBenefits(mydt, mydt.AddMonths(1).AddDays(-1), isFI, True) OrElse doExtraMonth Then
@@ -413,8 +413,7 @@ Partial Public Class ClinicServicesDataModuleService
                                 Dim doAdd As Boolean = True
                                 ' Tailored prescriptions, and months with no milestone or an empty
                                 ' milestone package, are added without comparison.
-                                If Not prevRx.Name.ToLower.Contains("tailored") Then
-                                    If participant.PreviousMilestoneFoodPackageRX IsNot Nothing AndAlso participant.PreviousMilestoneFoodPackageRX.RxFoodPackage.Tables(0).Rows.Count > 0 Then
+                                    If Not prevRx.Name.ToLower.Contains("tailored") AndAlso participant.PreviousMilestoneFoodPackageRX IsNot Nothing AndAlso participant.PreviousMilestoneFoodPackageRX.RxFoodPackage.Tables(0).Rows.Count > 0 Then
                                         ' The main, two-thirds and one-third packages are compared
                                         ' in order. Adding continues only while each comparison
                                         ' returns True.
@@ -499,7 +498,6 @@ Partial Public Class ClinicServicesDataModuleService
                                             participant.PreviousMilestoneFoodPackageRX = nrx
                                         End If
                                     End If
-                                End If
                             End If
 
                             nrx = Nothing
