@@ -78,7 +78,7 @@ Namespace Services
         Private Function RowInTable(dr As DataRow, dt As DataTable) As Boolean
             Dim bIsMatch As Boolean
             For Each rowB As DataRow In dt.Rows
-                If dr(0) = rowB(0) AndAlso dr(2) = rowB(2) AndAlso Not rowB.RowState = DataRowState.Deleted Then
+                If Not rowB.RowState = DataRowState.Deleted AndAlso dr(0) = rowB(0) AndAlso dr(2) = rowB(2) Then
                     bIsMatch = True
                     For Each col As DataColumn In dt.Columns
                         ' Only columns whose names start with "F", plus Month, take part in the
