@@ -410,7 +410,9 @@ Namespace Services
 
             Dim benefitFamilyDatasetEntity As ClinicServices.BusinessObjects.BenefitFamilyDatasetEntity = Me._service.GetBenefitFamilyByFFFamilyId(FFFamilyId, _isEBTState, False, _isFarmersMarketState)
 
-            Return Me._translator.Translate(Of cBenefitFamilyDatasetEntity)(benefitFamilyDatasetEntity)
+            Dim translatedFamily As cBenefitFamilyDatasetEntity = Me._translator.Translate(Of cBenefitFamilyDatasetEntity)(benefitFamilyDatasetEntity)
+            RemoveEntityTranslators(entityTrnslators)
+            Return translatedFamily
         End Function
 
 
