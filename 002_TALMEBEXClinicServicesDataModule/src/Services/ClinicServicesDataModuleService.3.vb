@@ -120,8 +120,9 @@ Namespace Services
                         Dim translators As List(Of IEntityTranslator)
                         Dim serviceDatasetEntity As BenefitFamilyDatasetEntity
                         ' Translators must be registered before either Translate call. They are
-                        ' removed only after InitializeBenefitFamilyData has run.
+                        ' removed after InitializeBenefitFamilyData has run, or when a call fails.
                         translators = RegisterEntityTranslators()
+                        Try
                         serviceDatasetEntity = Me._translator.Translate(Of BenefitFamilyDatasetEntity)(Me._benefitFamilyDatasetEntity)
 
                         Me.ClearBenefitFamilyData()
@@ -152,7 +153,9 @@ Namespace Services
                         ' This is raised after reinitialisation so listeners read the reloaded
                         ' data.
                         RaiseEvent BenefitFamilyDatasetEntityRefreshed(Me, New System.EventArgs)
-                        RemoveEntityTranslators(translators)
+                        Finally
+                            RemoveEntityTranslators(translators)
+                        End Try
 
                         ' The cached serialized inventory is refreshed only when
                         ' _bpumpValueChanged is set.
@@ -292,6 +295,7 @@ Namespace Services
                             ' The backup is restored before rethrowing so a failed save leaves the
                             ' previous data in place.
                             Me._benefitFamilyDatasetEntity = tmpBackupFamily 'MDI-514 Saves shouldn't fail and reset data
+                            RemoveEntityTranslators(translators)
                             Throw ex
                         End Try
 
@@ -374,10 +378,9 @@ Namespace Services
                                     _chkEbtCardRemoval = New ClientList(Of cEBTCard) 'so we don't modify objects we are enumerating
                                     For Each ecard In inc.cEBTCardList
                                         If ecard.isChanged Then
-                                            ' This adds every card of the income family, once for
-                                            ' each changed card, so entries can repeat. The later
-                                            ' lookup by ID takes the first match.
-                                            changedEBTCardList.AddRange(inc.cEBTCardList)
+                                            ' Only the changed card is collected, for the later
+                                            ' lookup by ID.
+                                            changedEBTCardList.Add(ecard)
 
                                             _chkEbtCardRemoval.Add(ecard)
                                         End If
@@ -411,7 +414,7 @@ Namespace Services
             Me._benefitFamilyDatasetEntity = Me._translator.Translate(Of cBenefitFamilyDatasetEntity)(serviceDatasetEntity)
 
             ' Any server message cancels the whole refresh block. That means no reinitialisation,
-            ' no refresh event, no translator removal, no manual FI or EBT card save, and the
+            ' no refresh event, no manual FI or EBT card save, and the
             ' pending card set is not cleared.
             Dim continueWithRefresh As Boolean = True
             'Display clinic services DAAB messages
@@ -493,9 +496,11 @@ Namespace Services
                                         If ccard IsNot Nothing Then 'not caught in other operations because the retrieval occured in another family PBCustomerObject
                                             eCard.cEBTIssuanceList.AddRange(ccard.cEBTIssuanceList)
                                         End If
-                                        ' Unlike SaveBenefitFamily, this adds the card without
-                                        ' checking whether the ID is already in the list.
-                                        IncF.cEBTCardList.Add(eCard)
+                                        ' As in SaveBenefitFamily, the card is added only when
+                                        ' its ID is not already in the list.
+                                        If IncF.cEBTCardList.FindFirstInTheList(chk1) Is Nothing Then
+                                            IncF.cEBTCardList.Add(eCard)
+                                        End If
                                     End If
                                 End If
                             Next
@@ -503,6 +508,8 @@ Namespace Services
                     End If
                     Me._EBTCardDataSetEntity.cEBTCardList.Clear()
                 End If
+            Else
+                RemoveEntityTranslators(translators)
             End If
 
             ' The second Collect reclaims objects whose finalizers ran during
