@@ -137,17 +137,18 @@ Partial Public Class ClinicServicesDataModuleService
             ' nothing is sent and the translators are never registered.
             If Not _EBTCardDataSetEntity.RemoveUnchanged() Then
                 Dim translators As List(Of IEntityTranslator) = RegisterEBTCardDatasetTranslators()
+                Try
                 Dim ebtCardServiceEntity As EBTCardDataSetEntity
 
                 ' A pending new card set with at least one card takes precedence over the cached
                 ' card.
                 If Not NewEBTCardDataSetEntity Is Nothing AndAlso NewEBTCardDataSetEntity.cEBTCardList.Count > 0 Then
                     NewEBTCardDataSetEntity.RemoveUnchanged()
-                    ' The cached card is dropped before the service call, so if SaveEBTCard
-                    ' throws, the cache stays Nothing while NewEBTCardDataSetEntity is kept for
+                    ' The cached card is dropped only after the service call, so if SaveEBTCard
+                    ' throws, the cache and NewEBTCardDataSetEntity are both kept for
                     ' the next attempt.
-                    _EBTCardDataSetEntity = Nothing
                     ebtCardServiceEntity = Me._service.SaveEBTCard(Me._translator.Translate(Of EBTCardDataSetEntity)(NewEBTCardDataSetEntity))
+                    _EBTCardDataSetEntity = Nothing
 
                     ' The cache is replaced with what the service returned, so later saves start
                     ' from the saved state rather than the submitted one.
@@ -165,7 +166,9 @@ Partial Public Class ClinicServicesDataModuleService
                     _EBTCardDataSetEntity = Me._translator.Translate(Of cEBTCardDataSetEntity)(ebtCardServiceEntity)
                 End If
 
+                Finally
                 RemoveEBTCardDatasetTranslators(translators)
+                End Try
             End If
         End If
     End Sub
