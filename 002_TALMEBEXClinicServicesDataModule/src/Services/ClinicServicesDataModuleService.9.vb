@@ -68,11 +68,11 @@ Namespace Services
                                         ' participant repeated in the list is still counted once.
                                         Dim liInfantEvaluation = From part As cParticipant In list
                                                                  From interviewInfant As cInterviewInfant In part.cInterviewInfantList
-                                                                 Where interviewInfant.InsertDt.Date = part.cInterviewInfantList.Where(Function(item) _
+                                                                 Where interviewInfant.InsertDt = part.cInterviewInfantList.Where(Function(item) _
                                                                      (Trim(item.BFActionCd).Equals("EXCL") _
                                                                      OrElse (Trim(item.BFActionCd).Equals("PRIM")) _
                                                                      OrElse (Trim(item.BFActionCd).Equals("COMP")))) _
-                                                                     .OrderByDescending(Function(Item As cInterviewInfant) Item.RecordedDt.Date).ThenByDescending(Function(Item As cInterviewInfant) Item.InsertDt).Select(Function(interview As cInterviewInfant) interview.InsertDt).LastOrDefault()
+                                                                     .OrderByDescending(Function(Item As cInterviewInfant) Item.RecordedDt.Date).ThenByDescending(Function(Item As cInterviewInfant) Item.InsertDt).Select(Function(interview As cInterviewInfant) interview.InsertDt).FirstOrDefault()
                                                                  Group interviewInfant By Key = interviewInfant.Part_ID Into Group
                                                                  Select (From Item As cInterviewInfant In Group Order By Item.RecordedDt.Date Descending, Item.InsertDt Descending).FirstOrDefault
                                         ' An empty result leaves both the description and
@@ -80,7 +80,7 @@ Namespace Services
                                         ' skipped.
                                         If (Not liInfantEvaluation Is Nothing) AndAlso (liInfantEvaluation.Count > 0) Then
                                             Dim iCount As Integer = (From interview As cInterviewInfant In liInfantEvaluation
-                                                                     Where interview.BFActionCd.Equals("EXCL") OrElse interview.BFActionCd.Equals("PRIM") OrElse interview.BFActionCd.Equals("COMP")
+                                                                     Where Trim(interview.BFActionCd).Equals("EXCL") OrElse Trim(interview.BFActionCd).Equals("PRIM") OrElse Trim(interview.BFActionCd).Equals("COMP")
                                                                      Select interview).Count
                                             Select Case iCount
                                                 Case 1
