@@ -1056,7 +1056,7 @@ Partial Public Class cParticipantRX
                                 'get the info on the child under one food
                                 Dim anFIEbtPkgInCurMonth As cFI = (From items In part.cFIList
                                                                    Where items.CreateDt >= beginningOfMonth AndAlso
-                                                                         items.CreateDt <= endOfMonth
+                                                                         items.CreateDt < endOfMonth.AddDays(1)
                                                                    Order By items.CreateDt Descending
                                                                    Select items).FirstOrDefault
 
@@ -1215,7 +1215,7 @@ Partial Public Class cParticipantRX
 
                                 If unitsIssued > 0 AndAlso
                                    AllowProration() = "YES" Then
-                                    bGoodToGo = bGoodToGo AndAlso VerifyDecimalBasedIssuance(unitsIssued, "2/3", prodContainer, prod, alerts, participantID, errorService)
+                                    bGoodToGo = VerifyDecimalBasedIssuance(unitsIssued, "2/3", prodContainer, prod, alerts, participantID, errorService) AndAlso bGoodToGo
                                 End If
 
                                 If Not prod.MultiplierIssuanceNr Is Nothing Then
@@ -1412,7 +1412,7 @@ Partial Public Class cParticipantRX
 
                                 If unitsIssued > 0 AndAlso
                                    AllowProration().TrimEnd = "YES" Then
-                                    bGoodToGo = bGoodToGo AndAlso VerifyDecimalBasedIssuance(unitsIssued, "1/3", prodContainer, prod, alerts, participantID, errorService)
+                                    bGoodToGo = VerifyDecimalBasedIssuance(unitsIssued, "1/3", prodContainer, prod, alerts, participantID, errorService) AndAlso bGoodToGo
                                 End If
 
                                 If Not prod.MultiplierIssuanceNr Is Nothing Then
