@@ -253,8 +253,8 @@ Namespace Custom
             Me._age = GetAge()
 
             ' This runs after GetAge for the same reason as in the other constructor. _prevAnthro
-            ' is not set here, so CalculateBMIChange finds no previous reading unless PrevAnthro
-            ' is assigned later.
+            ' is set as there, so CalculateBMIChange finds the previous reading.
+            Me._prevAnthro = anthropometric.PrevAnthro
             Me.GetChartData()
         End Sub
 
@@ -410,13 +410,14 @@ Namespace Custom
         End Sub
 
         ''' <summary>
-        ''' This swaps in new measurements but keeps the age and chart flags from construction, so
-        ''' rows are still filtered by the original age.
+        ''' This swaps in new measurements and their previous measurement; the age and chart flags
+        ''' come from the caller.
         ''' </summary>
         Protected Overrides Sub GetChartData(ByVal GrowthDataSer As IGrowthDataService, ByVal anthropometrics As cAnthro)
             Dim datagrowth As New ClientList(Of cGrowthData)
             datagrowth = GrowthDataSer.GetGrowthData() ' gather all the data
             _anthropometric = anthropometrics
+            _prevAnthro = anthropometrics.PrevAnthro
             Me.GetChartData(datagrowth)
         End Sub
 #End Region

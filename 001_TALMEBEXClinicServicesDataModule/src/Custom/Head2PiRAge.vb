@@ -293,12 +293,15 @@ Public Class Head2PiRAge
     End Sub
 
     ''' <summary>
-    ''' Swaps in new measurements but keeps the age and flags computed at construction.
+    ''' Swaps in new measurements, their infant flag and previous measurement; the age comes
+    ''' from the caller.
     ''' </summary>
     Protected Overrides Sub GetChartData(ByVal GrowthDataSer As TALMEBEX.GrowthDataController.Interface.Services.IGrowthDataService, ByVal anthropometrics As cAnthro)
         Dim growthData As New TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of TALMEBEX.GrowthDataController.Interface.BusinessEntities.cGrowthData)()
         growthData = GrowthDataSer.GetGrowthData()
         _anthropometric = anthropometrics
+        IsInfant = (_age < 24)
+        _prevAnthro = anthropometrics.PrevAnthro
         GetChartData(growthData)
     End Sub
 #End Region

@@ -298,13 +298,15 @@ Public Class HeightAge
     End Function
 
     ''' <summary>
-    ''' Only the measurement is replaced. Age, chart flags and _prevAnthro keep their constructor
-    ''' values, so row selection still follows the original age.
+    ''' The measurement, its infant flag and previous measurement are replaced; the age and chart
+    ''' flags come from the caller.
     ''' </summary>
     Protected Overrides Sub GetChartData(ByVal GrowthDataSer As TALMEBEX.GrowthDataController.Interface.Services.IGrowthDataService, ByVal anthropometrics As cAnthro)
         Dim growthData As New TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of TALMEBEX.GrowthDataController.Interface.BusinessEntities.cGrowthData)()
         growthData = GrowthDataSer.GetGrowthData()
         _anthropometric = anthropometrics
+        IsInfant = _infantChart
+        _prevAnthro = anthropometrics.PrevAnthro
         GetChartData(growthData)
     End Sub
 

@@ -65,7 +65,7 @@ Namespace Custom
         End Sub
 
         ''' <summary>
-        ''' This constructor does not set IsInfant, so it keeps its default False. Growth data is
+        ''' This constructor sets IsInfant and _prevAnthro like the list-based one. Growth data is
         ''' fetched from the service.
         ''' </summary>
         Sub New(ByVal growthdataservice As IGrowthDataService, ByVal anthropometric As cAnthro, ByVal birthDate As Date,
@@ -77,6 +77,8 @@ Namespace Custom
             _weeksGestation = weeksGestation
             _sex = sexCode
             _age = GetAge()
+            IsInfant = _infantChart
+            _prevAnthro = anthropometric.PrevAnthro
             GetChartData()
         End Sub
         Public Property NextAnthro() As cAnthro

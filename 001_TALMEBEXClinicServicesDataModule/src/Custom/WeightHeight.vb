@@ -42,9 +42,8 @@ Namespace Custom
             _sex = sexCode
             _age = GetAge()
 
-            ' Only this constructor sets IsInfant, _prevAnthro and _nextAnthro. With the service
-            ' constructor IsInfant stays False, and the weight change is "NA" until PrevAnthro is
-            ' assigned.
+            ' Only this constructor sets _nextAnthro; the service constructor sets IsInfant and
+            ' _prevAnthro too.
             If _infantChart Then
                 IsInfant = True
             Else
@@ -69,21 +68,20 @@ Namespace Custom
             _weeksGestation = weeksGestation
             _sex = sexCode
             _age = GetAge()
+            IsInfant = _infantChart
+            _prevAnthro = anthropometric.PrevAnthro
             GetChartData()
 
         End Sub
 
 
         ''' <summary>
-        ''' True when either reason code is non-empty. The check is only made when both codes are
-        ''' non-Nothing; if either is Nothing the getter returns False.
+        ''' True when either reason code is non-empty. A reason code that is Nothing counts as empty.
         ''' </summary>
         Public Overrides ReadOnly Property InaccurateMeasurement As Boolean
             Get
-                If (_anthropometric.InaccurateWeightRsnCd IsNot Nothing And _anthropometric.InaccurateHeightRsnCd IsNot Nothing) Then
-
-                    Return Not (_anthropometric.InaccurateWeightRsnCd.ToString = String.Empty And _anthropometric.InaccurateHeightRsnCd.ToString = String.Empty)
-                End If
+                Return (_anthropometric.InaccurateWeightRsnCd IsNot Nothing AndAlso _anthropometric.InaccurateWeightRsnCd.ToString <> String.Empty) OrElse _
+                       (_anthropometric.InaccurateHeightRsnCd IsNot Nothing AndAlso _anthropometric.InaccurateHeightRsnCd.ToString <> String.Empty)
             End Get
         End Property
 
@@ -317,12 +315,15 @@ Namespace Custom
         End Sub
 
         ''' <summary>
-        ''' Replaces the stored measurement before filtering, so later reads use anthropometrics.
+        ''' Replaces the stored measurement, its infant flag and previous measurement before
+        ''' filtering, so later reads use anthropometrics.
         ''' </summary>
         Protected Overrides Sub GetChartData(ByVal GrowthDataSer As IGrowthDataService, ByVal anthropometrics As cAnthro)
             Dim _growthdata As ClientList(Of cGrowthData) = New ClientList(Of cGrowthData)
             _growthdata = GrowthDataSer.GetGrowthData()
             _anthropometric = anthropometrics
+            IsInfant = _infantChart
+            _prevAnthro = anthropometrics.PrevAnthro
             GetChartData(_growthdata)
         End Sub
 
