@@ -243,8 +243,9 @@ Namespace Custom
                 Dim strRtn As String = String.Empty
                 Dim cSvc As New CodeService
 
-                ' Participanttypecd must not be Nothing, because ToUpper is called on it. The code
-                ' is uppercased before the lookup in code group 1.
+                ' An unset Participanttypecd gives an empty description. The code is uppercased
+                ' before the lookup in code group 1.
+                If _Participanttypecd Is Nothing Then Return strRtn
                 Return cSvc.GetCodeDescription(1, _Participanttypecd.ToUpper)
             End Get
         End Property
@@ -252,7 +253,8 @@ Namespace Custom
             Get
                 Dim strRtn As String = String.Empty
 
-                ' Throws if Participanttypecd is Nothing.
+                ' An unset Participanttypecd gives an empty code.
+                If _Participanttypecd Is Nothing Then Return strRtn
                 Return _Participanttypecd.ToUpper
             End Get
         End Property
