@@ -204,7 +204,7 @@ Public Class cBenefitFamily
                                                 ' order that qualifies supplies the day. If none
                                                 ' qualifies, alternativeFFDateTime stays unchanged
                                                 ' and this child has no effect.
-                                                If fi.FirstUseDt.Value.Date >= lastRetrieval.Date Then
+                                                If fi.FirstUseDt.HasValue AndAlso fi.FirstUseDt.Value.Date >= lastRetrieval.Date Then
                                                     alternativeFFDateTime = lastRetrieval
                                                     alternativeFFDay = fi.FirstUseDt.Value.Day
 
@@ -220,7 +220,7 @@ Public Class cBenefitFamily
                                                 ' child has no FI records at all. An FI list whose
                                                 ' records all fall before the retrieval date still
                                                 ' blocks this branch.
-                                                If fi.FirstUseDt.Value.Date >= lastRetrieval.Date Then
+                                                If fi.FirstUseDt.HasValue AndAlso fi.FirstUseDt.Value.Date >= lastRetrieval.Date Then
                                                     alternativeFFDateTime = lastRetrieval
                                                     alternativeFFDay = fi.FirstUseDt.Value.Day
 

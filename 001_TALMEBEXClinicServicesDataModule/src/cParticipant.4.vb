@@ -179,10 +179,9 @@ Partial Public Class cParticipant
             tmpFIList.SortList("FirstUseDt", _
             ComponentModel.ListSortDirection.Descending)
             For Each fi In tmpFIList
-                ' Every FI in the list must have FirstUseDt, since Value is read before any
-                ' filter. Only the calendar date is compared, so an FI first used at any time
-                ' on the LDTU day still counts.
-                If fi.FirstUseDt.Value.Date <= LDTU.Date Then
+                ' An FI without FirstUseDt is skipped. Only the calendar date is compared, so an
+                ' FI first used at any time on the LDTU day still counts.
+                If fi.FirstUseDt.HasValue AndAlso fi.FirstUseDt.Value.Date <= LDTU.Date Then
                     ' Voided FIs and ones not yet saved never become the current FI.
                     If fi.VoidDt Is Nothing AndAlso fi.isNew = False Then
                         If curFI Is Nothing Then
