@@ -995,11 +995,11 @@ Public Class cBenefitFamily
 
             For Each cFamPhysicalAddress In cFamAddressList
                 If latestEffectiveDate Is Nothing Then
-                    latestEffectiveDate = cFamPhysicalAddress.EffectiveDt.Date.ToLocalTime
+                    latestEffectiveDate = cFamPhysicalAddress.EffectiveDt.LocalDateTime.Date
                 End If
                 If cFamPhysicalAddress.EffectiveDt.ToLocalTime >= latestEffectiveDate Then
                     currAddress = cFamPhysicalAddress
-                    latestEffectiveDate = cFamPhysicalAddress.EffectiveDt.Date.ToLocalTime
+                    latestEffectiveDate = cFamPhysicalAddress.EffectiveDt.LocalDateTime.Date
                 End If
             Next
             Return currAddress
@@ -1164,14 +1164,14 @@ Public Class cBenefitFamily
                 If mostRecentAppDateTime Is Nothing AndAlso resApp.StartTime <= DateTime.Now.Date Then
                     ' The threshold is taken from the first entry after the descending sort
                     ' that passes the date filter below.
-                    mostRecentAppDateTime = resApp.StartTime.DateTime.ToLocalTime
+                    mostRecentAppDateTime = resApp.StartTime.LocalDateTime
                 End If
                 ' Only appointments that started before midnight at the start of today count. An
                 ' appointment later today is left out.
                 If resApp.StartTime <= DateTime.Now.Date Then
                     If resApp.StartTime.ToLocalTime >= mostRecentAppDateTime Then
                         currAppHistory = resApp
-                        mostRecentAppDateTime = resApp.StartTime.DateTime.ToLocalTime
+                        mostRecentAppDateTime = resApp.StartTime.LocalDateTime
                     End If
 
                 End If
@@ -1228,13 +1228,13 @@ Public Class cBenefitFamily
             allmv.SortList("RecordedDt", System.ComponentModel.ListSortDirection.Descending)
             For Each mv As cMotorVoter In allmv
                 If mostRecentRecDateTime Is Nothing Then
-                    mostRecentRecDateTime = mv.RecordedDt.DateTime.ToLocalTime
+                    mostRecentRecDateTime = mv.RecordedDt.LocalDateTime
                 End If
                 ' The threshold is the full latest RecordedDt. Only entries recorded at exactly
                 ' that moment can win, and among ties the last in sort order is returned.
                 If mv.RecordedDt.ToLocalTime >= mostRecentRecDateTime Then
                     currMotorVoter = mv
-                    mostRecentRecDateTime = mv.RecordedDt.DateTime.ToLocalTime
+                    mostRecentRecDateTime = mv.RecordedDt.LocalDateTime
                 End If
 
             Next
