@@ -1196,13 +1196,13 @@ Public Class cBenefitFamily
             allRefers.SortList("RecordedDt", System.ComponentModel.ListSortDirection.Descending)
             For Each fRef As cFamilyReferral In allRefers
                 If mostRecentReferralDateTime Is Nothing Then
-                    ' The threshold is the start of the latest RecordedDt day. Every entry
-                    ' recorded on that day passes, so the last of them in sort order is returned.
-                    mostRecentReferralDateTime = fRef.RecordedDt.Date.ToLocalTime
+                    ' The threshold is the start of the latest RecordedDt day, and once an
+                    ' entry is picked later ones do not replace it, so the newest is returned.
+                    mostRecentReferralDateTime = fRef.RecordedDt.LocalDateTime.Date
                 End If
-                If fRef.RecordedDt.ToLocalTime >= mostRecentReferralDateTime Then
+                If currFamReferral Is Nothing AndAlso fRef.RecordedDt.ToLocalTime >= mostRecentReferralDateTime Then
                     currFamReferral = fRef
-                    mostRecentReferralDateTime = fRef.RecordedDt.Date.ToLocalTime
+                    mostRecentReferralDateTime = fRef.RecordedDt.LocalDateTime.Date
                 End If
 
             Next

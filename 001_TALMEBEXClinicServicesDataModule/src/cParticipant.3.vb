@@ -34,12 +34,10 @@ Partial Public Class cParticipant
                         enddateOfthevalidatedBFPCContact = contact.RecordedDt.Date
                     End If
                     ' Only the first pass sets the threshold, to midnight of the newest
-                    ' contact's day. Every contact from that same day then passes and replaces
-                    ' the earlier pick. Given the descending sort, contacts at 10 Mar 15:00,
-                    ' 10 Mar 09:00 and 9 Mar 18:00 give a threshold of 10 Mar 00:00, so the
-                    ' 09:00 contact is returned. That is the one that comes last in sorted
-                    ' order for the newest day.
-                    If contact.RecordedDt >= enddateOfthevalidatedBFPCContact Then
+                    ' contact's day, and once a contact is picked later ones do not replace
+                    ' it. Given the descending sort, contacts at 10 Mar 15:00, 10 Mar 09:00
+                    ' and 9 Mar 18:00 give the 15:00 contact.
+                    If returnVal Is Nothing AndAlso contact.RecordedDt >= enddateOfthevalidatedBFPCContact Then
                         returnVal = contact
                         enddateOfthevalidatedBFPCContact = contact.RecordedDt.Date
                     End If
@@ -76,7 +74,7 @@ Partial Public Class cParticipant
                     If Not enddateOfthevalidatedBFPCContact.HasValue Then
                         enddateOfthevalidatedBFPCContact = contact.RecordedDt.Date
                     End If
-                    If contact.RecordedDt >= enddateOfthevalidatedBFPCContact Then
+                    If returnVal Is Nothing AndAlso contact.RecordedDt >= enddateOfthevalidatedBFPCContact Then
                         returnVal = contact
                         enddateOfthevalidatedBFPCContact = contact.RecordedDt.Date
                     End If
@@ -374,7 +372,7 @@ Partial Public Class cParticipant
                     If Not enddateOfthevalidatedBreastPump.HasValue Then
                         enddateOfthevalidatedBreastPump = breastpump.RecordedDt.Date
                     End If
-                    If breastpump.RecordedDt >= enddateOfthevalidatedBreastPump Then
+                    If returnVal Is Nothing AndAlso breastpump.RecordedDt >= enddateOfthevalidatedBreastPump Then
                         returnVal = breastpump
                         enddateOfthevalidatedBreastPump = breastpump.RecordedDt.Date
                     End If
@@ -401,7 +399,7 @@ Partial Public Class cParticipant
                     If Not enddateOfthevalidatedBreastPump.HasValue Then
                         enddateOfthevalidatedBreastPump = breastpump.RecordedDt.Date
                     End If
-                    If breastpump.RecordedDt >= enddateOfthevalidatedBreastPump Then
+                    If returnVal Is Nothing AndAlso breastpump.RecordedDt >= enddateOfthevalidatedBreastPump Then
                         returnVal = breastpump
                         enddateOfthevalidatedBreastPump = breastpump.RecordedDt.Date
                     End If
