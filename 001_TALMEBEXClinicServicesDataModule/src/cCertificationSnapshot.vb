@@ -563,7 +563,7 @@ Public Class cCertificationSnapshot
             If _IncDetailRecordedDt.HasValue Then
                 ' A stored minimum date counts as blank, the same as Nothing. BWColDtString
                 ' follows the same rule for CollectionDt.
-                If _IncDetailRecordedDt <> Date.MinValue Then
+                If _IncDetailRecordedDt <> DateTimeOffset.MinValue Then
                     strinvalue = _IncDetailRecordedDt.Value.Date.ToShortDateString
                 End If
             End If
@@ -575,7 +575,7 @@ Public Class cCertificationSnapshot
         Get
             Dim strinvalue As String = String.Empty
             If _CollectionDt.HasValue Then
-                If _CollectionDt <> Date.MinValue Then
+                If _CollectionDt <> DateTimeOffset.MinValue Then
                     strinvalue = _CollectionDt.Value.Date.ToShortDateString
                 End If
             End If

@@ -45,7 +45,7 @@ Partial Public Class cParticipant
             End If
 
             ' Ticket #17771 - If the LMP is null in CalcWksGestBasedOnPregRecord() then WIC will try to calculate Weeks Gestation off the child 
-            If pregnancy.LastMenstrualPeriod IsNot Nothing AndAlso pregnancy.LastMenstrualPeriod <> DateTime.MinValue Then
+            If pregnancy.LastMenstrualPeriod IsNot Nothing AndAlso pregnancy.LastMenstrualPeriod <> DateTimeOffset.MinValue Then
                 lmpDate = pregnancy.LastMenstrualPeriod.Value.Date
             End If
         End If

@@ -326,7 +326,7 @@ Public Class cPregnancy
             actualdeliverydate = Me.ActualDeliveryDtDate
         End If
 
-        If Me.LastMenstrualPeriod IsNot Nothing AndAlso Me.LastMenstrualPeriod <> DateTime.MinValue Then
+        If Me.LastMenstrualPeriod IsNot Nothing AndAlso Me.LastMenstrualPeriod <> DateTimeOffset.MinValue Then
             lmpdate = Me.LastMenstrualPeriod.Value.Date
         End If
 
