@@ -452,10 +452,11 @@ Partial Public Class cParticipant
         Dim filteredPregnancies As IEnumerable(Of cPregnancy)
         ' Records with no LMP are tested against the range by their EffectiveDt instead.
         ' inclusive affects only the lower bound, and afterDate is always
-        ' inclusive. asOfDate and afterDate are compared as passed, including any time of day.
+        ' inclusive. The inclusive lower bound takes asOfDate's day; otherwise the dates are
+        ' compared as passed, including any time of day.
         If inclusive Then
             filteredPregnancies = From preg As cPregnancy In cPregnancyList
-                                  Where If(preg.LastMenstrualPeriod IsNot Nothing, preg.LastMenstrualPeriod.Value.Date, preg.EffectiveDt.Date) >= asOfDate AndAlso
+                                  Where If(preg.LastMenstrualPeriod IsNot Nothing, preg.LastMenstrualPeriod.Value.Date, preg.EffectiveDt.Date) >= asOfDate.Date AndAlso
                                       If(preg.LastMenstrualPeriod IsNot Nothing, preg.LastMenstrualPeriod.Value.Date, preg.EffectiveDt.Date) <= afterDate
         Else
             filteredPregnancies = From preg As cPregnancy In cPregnancyList
