@@ -207,6 +207,7 @@ Public Class cBreastPumpSignatureImage
         clone.InsertDt = Me._InsertDt
         clone.FMem_ID = Me._FMem_ID
         clone.ProofofIdentityCd = Me._ProofofIdentityCd
+        clone.NoSignatureChecked = Me._noSignatureChecked
         Return clone
     End Function
 

@@ -193,8 +193,7 @@ Public Class cIncomeDetermSignatureImage
 
     ''' <summary>
     ''' The clone shares the same CapturedImage array, so changing its bytes affects both objects.
-    ''' NoSignatureChecked is not copied and starts False on the clone, so the clone's Validate
-    ''' skips the reason check.
+    ''' NoSignatureChecked is copied, so the clone's Validate keeps the reason check.
     ''' </summary>
     Public Overridable Function CloneMe() As cIncomeDetermSignatureImage
 
@@ -213,6 +212,7 @@ Public Class cIncomeDetermSignatureImage
         clonedCIncomeDetermSignatureImage.InsertDt = Me._InsertDt
         clonedCIncomeDetermSignatureImage.FMem_ID = Me._FMem_ID
         clonedCIncomeDetermSignatureImage.ProofofIdentityCd = Me._ProofofIdentityCd
+        clonedCIncomeDetermSignatureImage.NoSignatureChecked = Me._noSignatureChecked
 
         Return clonedCIncomeDetermSignatureImage
     End Function

@@ -203,12 +203,11 @@ Public Class cParticipantReferralSignatureImage
    End Function
 
    ''' <summary>
-   ''' NoSignatureChecked is not copied, so a clone always starts with it False and skips the
-   ''' reason check. CapturedImage is an array, so the clone shares the same bytes rather than
-   ''' holding a copy.
+   ''' NoSignatureChecked is copied, so a clone keeps the reason check. CapturedImage is an
+   ''' array, so the clone shares the same bytes rather than holding a copy.
    ''' </summary>
    Public Overridable Function CloneMe() As cParticipantReferralSignatureImage
-      Return New cParticipantReferralSignatureImage() With {.ID = _ID, .BFam_ID = _BFam_ID, .CapturedImage = _CapturedImage, .CaptureDt = _CaptureDt, .SPP_ID = _SPP_ID, .UserText = _UserText, .NoSignatureReasonCd = _NoSignatureReasonCd, .PersonType = _PersonType, .InsertStfpId = _InsertStfpId, .InsertDt = _InsertDt, .FMem_ID = _FMem_ID, .ProofofIdentityCd = _ProofofIdentityCd}
+      Return New cParticipantReferralSignatureImage() With {.ID = _ID, .BFam_ID = _BFam_ID, .CapturedImage = _CapturedImage, .CaptureDt = _CaptureDt, .SPP_ID = _SPP_ID, .UserText = _UserText, .NoSignatureReasonCd = _NoSignatureReasonCd, .PersonType = _PersonType, .InsertStfpId = _InsertStfpId, .InsertDt = _InsertDt, .FMem_ID = _FMem_ID, .ProofofIdentityCd = _ProofofIdentityCd, .NoSignatureChecked = _noSignatureChecked}
    End Function
 
 End Class
