@@ -115,6 +115,16 @@ Public Class cInfantBorn
 
         temp._fmemid = _fmemid
 
+        temp.RoleCd = RoleCd
+
+        temp.InfantFirstNm = InfantFirstNm
+
+        temp.InfantLastNm = InfantLastNm
+
+        temp.OrigCondBirthDt = OrigCondBirthDt
+
+        temp.PtReferralInfantAssignDt = PtReferralInfantAssignDt
+
         Return temp
 
     End Function
