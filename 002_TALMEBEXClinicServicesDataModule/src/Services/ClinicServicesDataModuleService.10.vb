@@ -230,8 +230,8 @@ Namespace Services
 
                 If dayOfTheMonth > 0 Then
                     If dayOfTheMonth > packageDate.Day Then
-                        firstUseDt = New Date(packageDate.Year, packageDate.Month, dayOfTheMonth)
-                        firstUseDt = firstUseDt.AddMonths(-1)
+                        Dim prevMonth As Date = New Date(packageDate.Year, packageDate.Month, 1).AddMonths(-1)
+                        firstUseDt = New Date(prevMonth.Year, prevMonth.Month, Math.Min(dayOfTheMonth, Date.DaysInMonth(prevMonth.Year, prevMonth.Month)))
                     Else
 
 
