@@ -165,11 +165,11 @@ Public Class cBloodWork
         Set(ByVal value As String)
             Dim t As Date
             ' A successful parse keeps only the date part. Text that cannot be parsed sets
-            ' RecordedDt to Date.MinValue instead of leaving the old value in place.
-            If Date.TryParse(value, t) Then
+            ' RecordedDt to DateTimeOffset.MinValue instead of leaving the old value in place.
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, t) OrElse Date.TryParse(value, t) Then
                 RecordedDt = t.Date
             Else
-                RecordedDt = Date.MinValue
+                RecordedDt = DateTimeOffset.MinValue
             End If
         End Set
     End Property

@@ -154,8 +154,9 @@ Public Class cBreastPump
     End Property
 
     ''' <summary>
-    ''' The getter drops the time of day. The setter parses with the current culture, and text that
-    ''' does not parse sets Date.MinValue instead of throwing.
+    ''' The getter drops the time of day. The setter reads the getter's month-first text in that
+    ''' order and other text by the current culture, and text that does not parse sets
+    ''' DateTimeOffset.MinValue instead of throwing.
     ''' </summary>
     Public Property ShortDate() As String
         Get
@@ -163,10 +164,10 @@ Public Class cBreastPump
         End Get
         Set(ByVal value As String)
             Dim dDate As Date
-            If Date.TryParse(value, dDate) Then
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, dDate) OrElse Date.TryParse(value, dDate) Then
                 Me.RecordedDt = dDate
             Else
-                Me.RecordedDt = Date.MinValue
+                Me.RecordedDt = DateTimeOffset.MinValue
             End If
         End Set
     End Property

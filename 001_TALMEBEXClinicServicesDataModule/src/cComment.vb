@@ -65,9 +65,9 @@ Public Property ShortDate() As String
 	End Get
 	Set(ByVal value As String)
 		Dim shortdt As DateTime
-		' Parses with the current culture and keeps only the date. The offset comes from the
-		' DateTime to DateTimeOffset conversion.
-		If DateTime.TryParse(value, shortdt) Then
+		' Reads the getter's month-first text in that order, other text with the current culture,
+		' and keeps only the date. The offset comes from the DateTime to DateTimeOffset conversion.
+		If DateTime.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, shortdt) OrElse DateTime.TryParse(value, shortdt) Then
 			EffectiveDt = New DateTime(shortdt.Year, shortdt.Month, shortdt.Day)
 		Else
 			' Unparseable input stores the minimum date instead of raising an error.

@@ -267,12 +267,12 @@ Public Class cCustomerService
         End Get
         Set(ByVal value As String)
             Dim dateValue As DateTime
-            If DateTime.TryParse(value, dateValue) Then
+            If DateTime.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, dateValue) OrElse DateTime.TryParse(value, dateValue) Then
                 '   Setting the date time to ensure the time portion is reset to midnight.
                 RecordedDt = New DateTime(dateValue.Year, dateValue.Month, dateValue.Day)
             Else
                 ' Text that does not parse does not raise an error; it stores the minimum date.
-                RecordedDt = DateTime.MinValue
+                RecordedDt = DateTimeOffset.MinValue
             End If
 
         End Set

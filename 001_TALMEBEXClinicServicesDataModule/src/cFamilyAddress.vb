@@ -55,16 +55,17 @@ Public Class cFamilyAddress
 #End Region
 #Region " Properties and Methods Not Mapped to the Database "
     ''' <summary>
-    ''' The "/" in the format is the current culture's date separator, and DateTime.Parse reads
-    ''' by the current culture, so the round trip depends on it. Parse throws on Nothing or
-    ''' unreadable text.
+    ''' The "/" in the format is the current culture's date separator. The setter reads text in
+    ''' that month-first form in that order; other text goes to DateTime.Parse, which reads by the
+    ''' current culture and throws on Nothing or unreadable text.
     ''' </summary>
     Public Property DisplayEffectiveDt() As String
         Get
             Return EffectiveDt.ToString("MM/dd/yyyy")
         End Get
         Set(ByVal value As String)
-            EffectiveDt = DateTime.Parse(value)
+            Dim parsed As Date
+            EffectiveDt = If(Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsed), parsed, DateTime.Parse(value))
         End Set
     End Property
 

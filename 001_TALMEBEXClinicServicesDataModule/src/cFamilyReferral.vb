@@ -76,7 +76,7 @@ Public Class cFamilyReferral
         End Get
         Set(ByVal Value As String)
             Dim parsed As Date
-            If Date.TryParse(Value, parsed) Then
+            If Date.TryParseExact(Value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsed) OrElse Date.TryParse(Value, parsed) Then
                 Me.RecordedDt = New DateTimeOffset(parsed.Date.Add(Me.RecordedDt.TimeOfDay), Me.RecordedDt.Offset)
             End If
         End Set

@@ -465,12 +465,13 @@ Public Class cIncomeDeterm
         End Get
         Set(value As String)
             Dim testDate As Date
-            ' Parsing uses the current culture. Empty or unparsable text sets RecordedDt to
-            ' Date.MinValue instead of keeping the previous date.
-            If Date.TryParse(value, testDate) Then
+            ' The getter's month-first text is read in that order, other text by the current
+            ' culture. Empty or unparsable text sets RecordedDt to DateTimeOffset.MinValue instead
+            ' of keeping the previous date.
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, testDate) OrElse Date.TryParse(value, testDate) Then
                 Me.RecordedDt = testDate
             Else
-                Me.RecordedDt = Date.MinValue
+                Me.RecordedDt = DateTimeOffset.MinValue
             End If
         End Set
     End Property

@@ -106,13 +106,14 @@ Public Class cInterviewChild
             Return RecordedDt.ToString("MM/dd/yyyy")
         End Get
         Set(ByVal value As String)
-            ' Parsing follows the current culture. Text that does not parse sets RecordedDt
-            ' from the default Date value instead of keeping the previous one.
+            ' The getter's month-first text is read in that order, other text by the current
+            ' culture. Text that does not parse sets RecordedDt to DateTimeOffset.MinValue instead
+            ' of keeping the previous one.
             Dim datevalue As DateTime
-            If DateTime.TryParse(value, datevalue) Then
+            If DateTime.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, datevalue) OrElse DateTime.TryParse(value, datevalue) Then
                 RecordedDt = datevalue
             Else
-                RecordedDt = New Date
+                RecordedDt = DateTimeOffset.MinValue
             End If
         End Set
     End Property

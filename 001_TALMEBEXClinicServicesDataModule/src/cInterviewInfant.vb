@@ -52,18 +52,19 @@ Inherits InterviewEvaluation
 
     Public Property ShortDate As String
         Get
-            ' In a custom format the slash is replaced by the current culture's date separator,
-            ' and TryParse in the setter also follows the current culture.
+            ' In a custom format the slash is replaced by the current culture's date separator.
+            ' The setter reads this month-first form in that order and other text by the current
+            ' culture.
             Return RecordedDt.ToString("MM/dd/yyyy")
         End Get
         Set(ByVal value As String)
             Dim thedate As Date
             ' A date-only string parses to midnight, so setting this drops the time of day from
-            ' RecordedDt. Text that does not parse sets Date.MinValue instead of raising an error.
-            If Date.TryParse(value, thedate) Then
+            ' RecordedDt. Text that does not parse sets DateTimeOffset.MinValue instead of raising an error.
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, thedate) OrElse Date.TryParse(value, thedate) Then
                 RecordedDt = thedate
             Else
-                RecordedDt = Date.MinValue
+                RecordedDt = DateTimeOffset.MinValue
             End If
         End Set
     End Property

@@ -156,10 +156,11 @@ Public Class cInterviewPPBF
             Return RecordedDt.ToString("MM/dd/yyyy")
         End Get
         Set(ByVal Value As String)
-            ' Parsing uses the current culture. Text that does not parse sets RecordedDt to
-            ' DateTimeOffset.MinValue instead of throwing.
+            ' The getter's month-first text is read in that order, other text by the current
+            ' culture. Text that does not parse sets RecordedDt to DateTimeOffset.MinValue instead
+            ' of throwing.
             Dim dt As Date
-            If Date.TryParse(Value, dt) Then
+            If Date.TryParseExact(Value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, dt) OrElse Date.TryParse(Value, dt) Then
                 RecordedDt = dt
             Else
                 RecordedDt = DateTimeOffset.MinValue

@@ -55,13 +55,14 @@ Public Class cInterviewPregnant
             Return RecordedDt.ToString("MM/dd/yyyy")
         End Get
         Set(ByVal value As String)
-            ' TryParse uses the current culture. If the text cannot be parsed, RecordedDt is set
-            ' to Date.MinValue instead of keeping its previous value.
+            ' The getter's month-first text is read in that order, other text by TryParse with the
+            ' current culture. If the text cannot be parsed, RecordedDt is set to
+            ' DateTimeOffset.MinValue instead of keeping its previous value.
             Dim d As Date
-            If (Date.TryParse(value, d)) Then
+            If (Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, d) OrElse Date.TryParse(value, d)) Then
                 Me.RecordedDt = d
             Else
-                Me.RecordedDt = Date.MinValue
+                Me.RecordedDt = DateTimeOffset.MinValue
             End If
         End Set
     End Property

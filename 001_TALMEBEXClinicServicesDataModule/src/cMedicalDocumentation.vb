@@ -109,7 +109,10 @@ Public Class cMedicalDocumentation
         Set(ByVal value As String)
 
             ' Text that is not a date is ignored and the previous effective date is kept.
-            If IsDate(value) Then
+            Dim parsed As Date
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsed) Then
+                EffectiveDt = parsed
+            ElseIf IsDate(value) Then
 
                 EffectiveDt = Date.Parse(value)
 

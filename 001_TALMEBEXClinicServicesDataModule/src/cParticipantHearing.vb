@@ -82,9 +82,9 @@ Public Class cParticipantHearing
         End Get
         Set(value As String)
             Dim dt As DateTime
-            ' Parsing uses the current culture. Only the calendar day is kept, so any time of
-            ' day in the text is dropped.
-            If DateTime.TryParse(value, dt) Then
+            ' The getter's month-first text is read in that order, other text by the current
+            ' culture. Only the calendar day is kept, so any time of day in the text is dropped.
+            If DateTime.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, dt) OrElse DateTime.TryParse(value, dt) Then
                 Me.AppealDt = dt.Date
             Else
                 ' Unparsable or empty text clears the date to MinValue rather than throwing.

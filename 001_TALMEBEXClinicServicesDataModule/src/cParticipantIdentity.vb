@@ -197,9 +197,10 @@ Partial Public Class cParticipantIdentity
     End Property
 
     ''' <summary>
-    ''' The setter parses with the current culture and drops the time part. Text that does not
-    ''' parse, including an empty string, gives DateTimeOffset.MinValue instead of an exception. The
-    ''' plain DateTime becomes a DateTimeOffset using the local offset.
+    ''' The setter reads the getter's month-first text in that order, other text with the current
+    ''' culture, and drops the time part. Text that does not parse, including an empty string,
+    ''' gives DateTimeOffset.MinValue instead of an exception. The plain DateTime becomes a
+    ''' DateTimeOffset using the local offset.
     ''' </summary>
     Public Property ShortDate() As String
         Get
@@ -207,7 +208,7 @@ Partial Public Class cParticipantIdentity
         End Get
         Set(ByVal value As String)
             Dim recordDt As DateTime
-            If DateTime.TryParse(value, recordDt) Then
+            If DateTime.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, recordDt) OrElse DateTime.TryParse(value, recordDt) Then
                 RecordedDt = New DateTime(recordDt.Year, recordDt.Month, recordDt.Day)
             Else
                 RecordedDt = DateTimeOffset.MinValue

@@ -317,7 +317,7 @@ Partial Public Class cParticipantRX
         End Get
         Set(ByVal value As String)
             Dim parsedDate As Date
-            If Date.TryParse(value, parsedDate) Then
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsedDate) OrElse Date.TryParse(value, parsedDate) Then
                 ' The parsed date starts at local midnight, but a date equal to today takes
                 ' the current time instead. Both the working and saved values get the same
                 ' offset, so EffectiveBegDtToUse will pick the saved one until the date is
@@ -348,7 +348,7 @@ Partial Public Class cParticipantRX
         End Get
         Set(ByVal value As String)
             Dim parsedDate As Date
-            If Date.TryParse(value, parsedDate) Then
+            If Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsedDate) OrElse Date.TryParse(value, parsedDate) Then
                 ' The end date is always stored at local midnight. Unparseable or empty text
                 ' clears the end date.
                 EffectiveEndDt = New DateTimeOffset(parsedDate.Date)

@@ -53,7 +53,8 @@ Partial Public Class cParticipantReferral
         Set(ByVal value As String)
             ' Unlike the identity record, this keeps the time part. Text that does not parse
             ' throws a FormatException, and Nothing throws as well.
-            RecordedDt = DateTime.Parse(value)
+            Dim parsed As Date
+            RecordedDt = If(Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsed), parsed, DateTime.Parse(value))
         End Set
     End Property
 

@@ -52,7 +52,8 @@ Public Class cParticipantViolation
         Set(value As String)
             ' Text that cannot be parsed throws a FormatException, and ViolationDt keeps its
             ' old value. Date-only text sets the time to midnight.
-            Me.ViolationDt = DateTime.Parse(value)
+            Dim parsed As Date
+            Me.ViolationDt = If(Date.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, parsed), parsed, DateTime.Parse(value))
         End Set
     End Property
     Public Sub New()

@@ -287,12 +287,13 @@ Public Class cPregnancy
         Set(ByVal value As String)
 
             Dim validDt As DateTime
-            ' Parsing follows the current culture. Unparseable text sets EffectiveDt to
-            ' DateTime.MinValue rather than leaving it unchanged.
-            If DateTime.TryParse(value, validDt) Then
+            ' The getter's month-first text is read in that order, other text by the current
+            ' culture. Unparseable text sets EffectiveDt to DateTimeOffset.MinValue rather than
+            ' leaving it unchanged.
+            If DateTime.TryParseExact(value, "MM/dd/yyyy", System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None, validDt) OrElse DateTime.TryParse(value, validDt) Then
                 EffectiveDt = validDt
             Else
-                EffectiveDt = DateTime.MinValue
+                EffectiveDt = DateTimeOffset.MinValue
             End If
         End Set
 
