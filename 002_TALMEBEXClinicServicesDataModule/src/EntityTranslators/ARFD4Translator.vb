@@ -117,7 +117,7 @@ Namespace EntityTranslators
             If value.SendDt.HasValue Then
                 ret.SendDt = value.SendDt.Value.ToLocalTime()
                 ret.SendDtAsSaved = value.SendDt
-                ret.SendDtDate = value.SendDt.Value.Date
+                ret.SendDtDate = value.SendDt.Value.ToLocalTime.Date
             Else
                 ret.SendDt = value.SendDt
                 ret.SendDtAsSaved = value.SendDt

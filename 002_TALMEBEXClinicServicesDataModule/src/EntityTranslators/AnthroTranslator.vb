@@ -269,16 +269,15 @@ Namespace EntityTranslators
 
             tmpBO.RecordedDt = value.RecordedDt.ToLocalTime
             tmpBO.RecordedDtAsSaved = value.RecordedDt
-            ' This is the date part of the stored value, not of the local time, so near midnight
-            ' it can differ from the date in RecordedDt.
-            tmpBO.RecordedDtDate = value.RecordedDt.Date
+            ' This is the date part of the local time, so it matches the date in RecordedDt.
+            tmpBO.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' The local value is recorded as the original, matching what RecordedDt now holds.
             ' Most other fields record the contract value.
             tmpBO.OriginalValues.Add("RecordedDt", tmpBO.RecordedDt)
             If value.CollectedDt.HasValue Then
                 tmpBO.CollectedDt = value.CollectedDt.Value.ToLocalTime()
                 tmpBO.CollectedDtAsSaved = value.CollectedDt
-                tmpBO.CollectedDtDate = value.CollectedDt.Value.Date
+                tmpBO.CollectedDtDate = value.CollectedDt.Value.ToLocalTime.Date
             Else
                 tmpBO.CollectedDt = value.CollectedDt
                 tmpBO.CollectedDtAsSaved = value.CollectedDt

@@ -271,18 +271,17 @@ Namespace EntityTranslators
 
             tmpBO.ApplicationDt = value.ApplicationDt.ToLocalTime
             tmpBO.ApplicationDtAsSaved = value.ApplicationDt
-            ' This is the date of the stored value, not of the local copy, so the two can disagree
-            ' near midnight.
-            tmpBO.ApplicationDtDate = value.ApplicationDt.Date
+            ' This is the date of the local copy, so it matches the day ApplicationDt shows.
+            tmpBO.ApplicationDtDate = value.ApplicationDt.ToLocalTime.Date
             ' The original is the local value that ApplicationDt now holds, so later comparisons
             ' use values in the same form.
             tmpBO.OriginalValues.Add("ApplicationDt", tmpBO.ApplicationDt)
-            ' With a value, the local copy, the stored value and the stored date are all filled.
+            ' With a value, the local copy, the stored value and the local date are all filled.
             ' Without one, all three are Nothing.
             If value.VOCLastCertBegDt.HasValue Then
                 tmpBO.VOCLastCertBegDt = value.VOCLastCertBegDt.Value.ToLocalTime()
                 tmpBO.VOCLastCertBegDtAsSaved = value.VOCLastCertBegDt
-                tmpBO.VOCLastCertBegDtDate = value.VOCLastCertBegDt.Value.Date
+                tmpBO.VOCLastCertBegDtDate = value.VOCLastCertBegDt.Value.ToLocalTime.Date
             Else
                 tmpBO.VOCLastCertBegDt = value.VOCLastCertBegDt
                 tmpBO.VOCLastCertBegDtAsSaved = value.VOCLastCertBegDt
@@ -293,7 +292,7 @@ Namespace EntityTranslators
             If value.VOCLastCertEndDt.HasValue Then
                 tmpBO.VOCLastCertEndDt = value.VOCLastCertEndDt.Value.ToLocalTime()
                 tmpBO.VOCLastCertEndDtAsSaved = value.VOCLastCertEndDt
-                tmpBO.VOCLastCertEndDtDate = value.VOCLastCertEndDt.Value.Date
+                tmpBO.VOCLastCertEndDtDate = value.VOCLastCertEndDt.Value.ToLocalTime.Date
             Else
                 tmpBO.VOCLastCertEndDt = value.VOCLastCertEndDt
                 tmpBO.VOCLastCertEndDtAsSaved = value.VOCLastCertEndDt
@@ -303,7 +302,7 @@ Namespace EntityTranslators
             If value.VOCBenefitStartDt.HasValue Then
                 tmpBO.VOCBenefitStartDt = value.VOCBenefitStartDt.Value.ToLocalTime()
                 tmpBO.VOCBenefitStartDtAsSaved = value.VOCBenefitStartDt
-                tmpBO.VOCBenefitStartDtDate = value.VOCBenefitStartDt.Value.Date
+                tmpBO.VOCBenefitStartDtDate = value.VOCBenefitStartDt.Value.ToLocalTime.Date
             Else
                 tmpBO.VOCBenefitStartDt = value.VOCBenefitStartDt
                 tmpBO.VOCBenefitStartDtAsSaved = value.VOCBenefitStartDt
@@ -313,7 +312,7 @@ Namespace EntityTranslators
             If value.VOCBenefitEndDt.HasValue Then
                 tmpBO.VOCBenefitEndDt = value.VOCBenefitEndDt.Value.ToLocalTime()
                 tmpBO.VOCBenefitEndDtAsSaved = value.VOCBenefitEndDt
-                tmpBO.VOCBenefitEndDtDate = value.VOCBenefitEndDt.Value.Date
+                tmpBO.VOCBenefitEndDtDate = value.VOCBenefitEndDt.Value.ToLocalTime.Date
             Else
                 tmpBO.VOCBenefitEndDt = value.VOCBenefitEndDt
                 tmpBO.VOCBenefitEndDtAsSaved = value.VOCBenefitEndDt
@@ -323,7 +322,7 @@ Namespace EntityTranslators
             If value.ApplicationEndDt.HasValue Then
                 tmpBO.ApplicationEndDt = value.ApplicationEndDt.Value.ToLocalTime()
                 tmpBO.ApplicationEndDtAsSaved = value.ApplicationEndDt
-                tmpBO.ApplicationEndDtDate = value.ApplicationEndDt.Value.Date
+                tmpBO.ApplicationEndDtDate = value.ApplicationEndDt.Value.ToLocalTime.Date
             Else
                 tmpBO.ApplicationEndDt = value.ApplicationEndDt
                 tmpBO.ApplicationEndDtAsSaved = value.ApplicationEndDt

@@ -184,7 +184,7 @@ Namespace EntityTranslators
             ' BusinessToService.
             result.StartTime = value.StartTime.ToLocalTime
             result.StartTimeAsSaved = value.StartTime
-            result.StartTimeDate = value.StartTime.Date
+            result.StartTimeDate = value.StartTime.ToLocalTime.Date
             ' The snapshot records the local time, matching the StartTime property it is compared
             ' with.
             result.OriginalValues.Add("StartTime", result.StartTime)
@@ -195,7 +195,7 @@ Namespace EntityTranslators
             If value.AutoDialFileDt.HasValue Then
                 result.AutoDialFileDt = value.AutoDialFileDt.Value.ToLocalTime
                 result.AutoDialFileDtAsSaved = value.AutoDialFileDt
-                result.AutoDialFileDtDate = value.AutoDialFileDt.Value.Date
+                result.AutoDialFileDtDate = value.AutoDialFileDt.Value.ToLocalTime.Date
             Else
                 ' With no date, all three fields are left empty.
                 result.AutoDialFileDt = value.AutoDialFileDt

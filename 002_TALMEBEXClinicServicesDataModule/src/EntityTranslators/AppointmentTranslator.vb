@@ -128,7 +128,7 @@ Namespace EntityTranslators
             ' Shown and edited in local time; the saved value is kept for the way back.
             ret.StartTime = value.StartTime.ToLocalTime()
             ret.StartTimeAsSaved = value.StartTime
-            ret.StartTimeDate = value.StartTime.Date
+            ret.StartTimeDate = value.StartTime.ToLocalTime.Date
             ret.OriginalValues.Add("StartTime", ret.StartTime)
             Dim participantList As cAppointmentParticipant() = service.Translate(Of cAppointmentParticipant())(value.AppointmentParticipantList)
             ret.cAppointmentParticipantList = New TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of cAppointmentParticipant)(participantList)

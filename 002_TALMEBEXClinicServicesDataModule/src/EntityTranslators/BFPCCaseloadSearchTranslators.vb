@@ -291,13 +291,12 @@ Public Class BFPCCaseloadSearchTranslator
         newValue.OriginalValues.Add("lastnamesuffix", value.lastnamesuffix)
         If value.EDD.HasValue Then
             ' Each date gets three values: local time for display, the untouched service value for
-            ' sending back, and a date part taken from the service value rather than the local
-            ' one. The date part can name a different day when the conversion crosses midnight.
-            ' For example, a saved 02:00 shows as 21:00 the day before at UTC-5, while EDDDate
-            ' keeps the saved day.
+            ' sending back, and a date part taken from the local value, so it names the day shown.
+            ' For example, a saved 02:00 shows as 21:00 the day before at UTC-5, and EDDDate
+            ' holds that day before.
             newValue.EDD = value.EDD.Value.ToLocalTime
             newValue.EDDAsSaved = value.EDD
-            newValue.EDDDate = value.EDD.Value.Date
+            newValue.EDDDate = value.EDD.Value.ToLocalTime.Date
         Else
             ' An empty date leaves all three values empty.
             newValue.EDD = value.EDD
@@ -310,7 +309,7 @@ Public Class BFPCCaseloadSearchTranslator
         If value.BFPCExitDt.HasValue Then
             newValue.BFPCExitDt = value.BFPCExitDt.Value.ToLocalTime
             newValue.BFPCExitDtAsSaved = value.BFPCExitDt
-            newValue.BFPCExitDtDate = value.BFPCExitDt.Value.Date
+            newValue.BFPCExitDtDate = value.BFPCExitDt.Value.ToLocalTime.Date
         Else
             newValue.BFPCExitDt = value.BFPCExitDt
             newValue.BFPCExitDtAsSaved = value.BFPCExitDt
@@ -365,7 +364,7 @@ Public Class BFPCCaseloadSearchTranslator
         If value.BFPCNextcontactDt.HasValue Then
             newValue.BFPCNextcontactDt = value.BFPCNextcontactDt.Value.ToLocalTime
             newValue.BFPCNextcontactDtAsSaved = value.BFPCNextcontactDt
-            newValue.BFPCNextcontactDtDate = value.BFPCNextcontactDt.Value.Date
+            newValue.BFPCNextcontactDtDate = value.BFPCNextcontactDt.Value.ToLocalTime.Date
         Else
             newValue.BFPCNextcontactDt = value.BFPCNextcontactDt
             newValue.BFPCNextcontactDtAsSaved = value.BFPCNextcontactDt

@@ -174,14 +174,14 @@ Namespace EntityTranslators
 			result.LocalModifiedDate = value.ModifyDt.ToLocalTime.ToString("MM/dd/yyyy")
 			result.RecordedDt = value.RecordedDt.ToLocalTime()
 			result.RecordedDtAsSaved = value.RecordedDt
-			' The date part is taken in the stored offset, not in local time.
-			result.RecordedDtDate = value.RecordedDt.Date
+			' The date part is taken in local time, not in the stored offset.
+			result.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
 			' The baseline holds the local value, the same form the client edits, so an untouched
 			' field compares equal.
 			result.OriginalValues.Add("RecordedDt", result.RecordedDt)
 			result.ContactDt = value.ContactDt.ToLocalTime()
 			result.ContactDtAsSaved = value.ContactDt
-			result.ContactDtDate = value.ContactDt.Date
+			result.ContactDtDate = value.ContactDt.ToLocalTime.Date
 			result.OriginalValues.Add("ContactDt", result.ContactDt)
 
 			Dim cBFPCDocumentationList = service.Translate(Of cBFPCDocumentation())(value.BFPCDocumentationList)

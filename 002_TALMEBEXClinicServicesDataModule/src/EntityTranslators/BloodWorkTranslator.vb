@@ -228,10 +228,10 @@ Namespace EntityTranslators
             translation.OriginalValues.Add("LeadTestinLastYearCd", value.LeadTestinLastYearCd)
             translation.RecordedDt = value.RecordedDt.ToLocalTime()
             translation.RecordedDtAsSaved = value.RecordedDt
-            ' The date part comes from the raw service value, not the local one. For example,
-            ' 02:00 universal read at UTC-5 shows 21:00 locally on the previous day, while this
-            ' date stays on the universal day.
-            translation.RecordedDtDate = value.RecordedDt.Date
+            ' The date part comes from the local value, not the raw service value. For example,
+            ' 02:00 universal read at UTC-5 shows 21:00 locally on the previous day, and this
+            ' date is that previous day too.
+            translation.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' The original is stored in local time to match the shown value, so change tracking
             ' compares like with like. The raw service value is kept in RecordedDtAsSaved for the
             ' save path.
@@ -272,7 +272,7 @@ Namespace EntityTranslators
             If value.CollectionDt.HasValue = True Then
                 translation.CollectionDt = value.CollectionDt.Value.ToLocalTime()
                 translation.CollectionDtAsSaved = value.CollectionDt
-                translation.CollectionDtDate = value.CollectionDt.Value.Date
+                translation.CollectionDtDate = value.CollectionDt.Value.ToLocalTime.Date
             Else
                 translation.CollectionDt = value.CollectionDt
                 translation.CollectionDtAsSaved = value.CollectionDt

@@ -145,8 +145,8 @@ Public Class BreastPumpTranslator
 
         retVal.RecordedDt = value.RecordedDt.ToLocalTime
         retVal.RecordedDtAsSaved = value.RecordedDt
-        ' The date part is taken in the saved offset, not in local time.
-        retVal.RecordedDtDate = value.RecordedDt.Date
+        ' The date part is taken in local time, not in the saved offset.
+        retVal.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
         ' The local value is stored so it matches what RecordedDt holds for later comparison.
         retVal.OriginalValues.Add("RecordedDt", retVal.RecordedDt)
         retVal.SIIHIssued_ID = value.SIIHIssued_ID

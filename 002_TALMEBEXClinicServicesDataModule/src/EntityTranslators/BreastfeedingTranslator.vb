@@ -207,9 +207,9 @@ Namespace EntityTranslators
             translation.OriginalValues.Add("Part_ID", value.Part_ID)
             translation.RecordedDt = value.RecordedDt.ToLocalTime()
             translation.RecordedDtAsSaved = value.RecordedDt
-            ' The date part comes from the raw service value. For example, 02:00 universal seen at
-            ' UTC-5 is 21:00 locally on the previous day, but this date keeps the universal day.
-            translation.RecordedDtDate = value.RecordedDt.Date
+            ' The date part comes from the local value. For example, 02:00 universal seen at
+            ' UTC-5 is 21:00 locally on the previous day, and this date is that previous day.
+            translation.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' The original is kept in local time, the same form as the shown value, so change
             ' tracking compares matching times. The raw value stays in RecordedDtAsSaved for the
             ' save path.

@@ -218,11 +218,11 @@ Public Class CertificationSnapshotTranslator
         If (value.AnthCollectedDt IsNot Nothing) Then
             ret.AnthCollectedDt = value.AnthCollectedDt.Value.ToLocalTime()
             ret.AnthCollectedDtAsSaved = value.AnthCollectedDt
-            ' The day is taken from the served value in its own offset, not from the local value,
-            ' so the two can differ by one. Example: 03:00 +00:00 viewed at UTC-5 shows 22:00 on
-            ' the day before, while AnthCollectedDtDate holds the +00:00 day. Every Date twin
+            ' The day is taken from the local value, not from the served value in its own offset,
+            ' so it matches the day shown. Example: 03:00 +00:00 viewed at UTC-5 shows 22:00 on
+            ' the day before, and AnthCollectedDtDate holds that day before. Every Date twin
             ' below is filled the same way.
-            ret.AnthCollectedDtDate = value.AnthCollectedDt.Value.Date
+            ret.AnthCollectedDtDate = value.AnthCollectedDt.Value.ToLocalTime.Date
         Else
             ' An empty served date leaves all three twins empty. BusinessToService reads that as
             ' both sides empty and sends empty.
@@ -242,7 +242,7 @@ Public Class CertificationSnapshotTranslator
         If (value.AnthRecordedDt IsNot Nothing) Then
             ret.AnthRecordedDt = value.AnthRecordedDt.Value.ToLocalTime()
             ret.AnthRecordedDtAsSaved = value.AnthRecordedDt
-            ret.AnthRecordedDtDate = value.AnthRecordedDt.Value.Date
+            ret.AnthRecordedDtDate = value.AnthRecordedDt.Value.ToLocalTime.Date
         Else
             ret.AnthRecordedDt = value.AnthRecordedDt
             ret.AnthRecordedDtAsSaved = value.AnthRecordedDt
@@ -256,7 +256,7 @@ Public Class CertificationSnapshotTranslator
         If (value.ApplicationDt IsNot Nothing) Then
             ret.ApplicationDt = value.ApplicationDt.Value.ToLocalTime()
             ret.ApplicationDtAsSaved = value.ApplicationDt
-            ret.ApplicationDtDate = value.ApplicationDt.Value.Date
+            ret.ApplicationDtDate = value.ApplicationDt.Value.ToLocalTime.Date
         Else
             ret.ApplicationDt = value.ApplicationDt
             ret.ApplicationDtAsSaved = value.ApplicationDt
@@ -268,7 +268,7 @@ Public Class CertificationSnapshotTranslator
         If (value.VOCLastCertBegDt IsNot Nothing) Then
             ret.VOCLastCertBegDt = value.VOCLastCertBegDt.Value.ToLocalTime()
             ret.VOCLastCertBegDtAsSaved = value.VOCLastCertBegDt
-            ret.VOCLastCertBegDtDate = value.VOCLastCertBegDt.Value.Date
+            ret.VOCLastCertBegDtDate = value.VOCLastCertBegDt.Value.ToLocalTime.Date
         Else
             ret.VOCLastCertBegDt = value.VOCLastCertBegDt
             ret.VOCLastCertBegDtAsSaved = value.VOCLastCertBegDt
@@ -278,7 +278,7 @@ Public Class CertificationSnapshotTranslator
         If (value.VOCLastCertEndDt IsNot Nothing) Then
             ret.VOCLastCertEndDt = value.VOCLastCertEndDt.Value.ToLocalTime()
             ret.VOCLastCertEndDtAsSaved = value.VOCLastCertEndDt
-            ret.VOCLastCertEndDtDate = value.VOCLastCertEndDt.Value.Date
+            ret.VOCLastCertEndDtDate = value.VOCLastCertEndDt.Value.ToLocalTime.Date
         Else
             ret.VOCLastCertEndDt = value.VOCLastCertEndDt
             ret.VOCLastCertEndDtAsSaved = value.VOCLastCertEndDt
@@ -288,7 +288,7 @@ Public Class CertificationSnapshotTranslator
         If (value.CollectionDt IsNot Nothing) Then
             ret.CollectionDt = value.CollectionDt.Value.ToLocalTime()
             ret.CollectionDtAsSaved = value.CollectionDt
-            ret.CollectionDtDate = value.CollectionDt.Value.Date
+            ret.CollectionDtDate = value.CollectionDt.Value.ToLocalTime.Date
         Else
             ret.CollectionDt = value.CollectionDt
             ret.CollectionDtAsSaved = value.CollectionDt
@@ -306,7 +306,7 @@ Public Class CertificationSnapshotTranslator
         If (value.BWRecordedDt IsNot Nothing) Then
             ret.BWRecordedDt = value.BWRecordedDt.Value.ToLocalTime()
             ret.BWRecordedDtAsSaved = value.BWRecordedDt
-            ret.BWRecordedDtDate = value.BWRecordedDt.Value.Date
+            ret.BWRecordedDtDate = value.BWRecordedDt.Value.ToLocalTime.Date
         Else
             ret.BWRecordedDt = value.BWRecordedDt
             ret.BWRecordedDtAsSaved = value.BWRecordedDt
@@ -322,7 +322,7 @@ Public Class CertificationSnapshotTranslator
         If (value.CategoricalEligibilityEndDt IsNot Nothing) Then
             ret.CategoricalEligibilityEndDt = value.CategoricalEligibilityEndDt.Value.ToLocalTime()
             ret.CategoricalEligibilityEndDtAsSaved = value.CategoricalEligibilityEndDt
-            ret.CategoricalEligibilityEndDtDate = value.CategoricalEligibilityEndDt.Value.Date
+            ret.CategoricalEligibilityEndDtDate = value.CategoricalEligibilityEndDt.Value.ToLocalTime.Date
         Else
             ret.CategoricalEligibilityEndDt = value.CategoricalEligibilityEndDt
             ret.CategoricalEligibilityEndDtAsSaved = value.CategoricalEligibilityEndDt
@@ -332,7 +332,7 @@ Public Class CertificationSnapshotTranslator
         If (value.CertificationEndDt IsNot Nothing) Then
             ret.CertificationEndDt = value.CertificationEndDt.Value.ToLocalTime()
             ret.CertificationEndDtAsSaved = value.CertificationEndDt
-            ret.CertificationEndDtDate = value.CertificationEndDt.Value.Date
+            ret.CertificationEndDtDate = value.CertificationEndDt.Value.ToLocalTime.Date
         Else
             ret.CertificationEndDt = value.CertificationEndDt
             ret.CertificationEndDtAsSaved = value.CertificationEndDt
@@ -344,7 +344,7 @@ Public Class CertificationSnapshotTranslator
         If (value.CertificationStartDt IsNot Nothing) Then
             ret.CertificationStartDt = value.CertificationStartDt.Value.ToLocalTime()
             ret.CertificationStartDtAsSaved = value.CertificationStartDt
-            ret.CertificationStartDtDate = value.CertificationStartDt.Value.Date
+            ret.CertificationStartDtDate = value.CertificationStartDt.Value.ToLocalTime.Date
         Else
             ret.CertificationStartDt = value.CertificationStartDt
             ret.CertificationStartDtAsSaved = value.CertificationStartDt
@@ -362,7 +362,7 @@ Public Class CertificationSnapshotTranslator
         If (value.FAddEffectiveDt IsNot Nothing) Then
             ret.FAddEffectiveDt = value.FAddEffectiveDt.Value.ToLocalTime()
             ret.FAddEffectiveDtAsSaved = value.FAddEffectiveDt
-            ret.FAddEffectiveDtDate = value.FAddEffectiveDt.Value.Date
+            ret.FAddEffectiveDtDate = value.FAddEffectiveDt.Value.ToLocalTime.Date
         Else
             ret.FAddEffectiveDt = value.FAddEffectiveDt
             ret.FAddEffectiveDtAsSaved = value.FAddEffectiveDt
@@ -396,7 +396,7 @@ Public Class CertificationSnapshotTranslator
         If (value.IncDetailRecordedDt IsNot Nothing) Then
             ret.IncDetailRecordedDt = value.IncDetailRecordedDt.Value.ToLocalTime()
             ret.IncDetailRecordedDtAsSaved = value.IncDetailRecordedDt
-            ret.IncDetailRecordedDtDate = value.IncDetailRecordedDt.Value.Date
+            ret.IncDetailRecordedDtDate = value.IncDetailRecordedDt.Value.ToLocalTime.Date
         Else
             ret.IncDetailRecordedDt = value.IncDetailRecordedDt
             ret.IncDetailRecordedDtAsSaved = value.IncDetailRecordedDt
@@ -414,7 +414,7 @@ Public Class CertificationSnapshotTranslator
         If (value.MVRecordedDt IsNot Nothing) Then
             ret.MVRecordedDt = value.MVRecordedDt.Value.ToLocalTime()
             ret.MVRecordedDtAsSaved = value.MVRecordedDt
-            ret.MVRecordedDtDate = value.MVRecordedDt.Value.Date
+            ret.MVRecordedDtDate = value.MVRecordedDt.Value.ToLocalTime.Date
         Else
             ret.MVRecordedDt = value.MVRecordedDt
             ret.MVRecordedDtAsSaved = value.MVRecordedDt
@@ -440,7 +440,7 @@ Public Class CertificationSnapshotTranslator
         If (value.PTypRecordedDt IsNot Nothing) Then
             ret.PTypRecordedDt = value.PTypRecordedDt.Value.ToLocalTime()
             ret.PTypRecordedDtAsSaved = value.PTypRecordedDt
-            ret.PTypRecordedDtDate = value.PTypRecordedDt.Value.Date
+            ret.PTypRecordedDtDate = value.PTypRecordedDt.Value.ToLocalTime.Date
         Else
             ret.PTypRecordedDt = value.PTypRecordedDt
             ret.PTypRecordedDtAsSaved = value.PTypRecordedDt
@@ -458,7 +458,7 @@ Public Class CertificationSnapshotTranslator
         If (value.EligRecordedDt IsNot Nothing) Then
             ret.EligRecordedDt = value.EligRecordedDt.Value.ToLocalTime()
             ret.EligRecordedDtAsSaved = value.EligRecordedDt
-            ret.EligRecordedDtDate = value.EligRecordedDt.Value.Date
+            ret.EligRecordedDtDate = value.EligRecordedDt.Value.ToLocalTime.Date
         Else
             ret.EligRecordedDt = value.EligRecordedDt
             ret.EligRecordedDtAsSaved = value.EligRecordedDt
@@ -470,7 +470,7 @@ Public Class CertificationSnapshotTranslator
         If (value.ActualDeliveryDt IsNot Nothing) Then
             ret.ActualDeliveryDt = value.ActualDeliveryDt.Value.ToLocalTime()
             ret.ActualDeliveryDtAsSaved = value.ActualDeliveryDt
-            ret.ActualDeliveryDtDate = value.ActualDeliveryDt.Value.Date
+            ret.ActualDeliveryDtDate = value.ActualDeliveryDt.Value.ToLocalTime.Date
         Else
             ret.ActualDeliveryDt = value.ActualDeliveryDt
             ret.ActualDeliveryDtAsSaved = value.ActualDeliveryDt
@@ -480,7 +480,7 @@ Public Class CertificationSnapshotTranslator
         If (value.PregEffectiveDt IsNot Nothing) Then
             ret.PregEffectiveDt = value.PregEffectiveDt.Value.ToLocalTime()
             ret.PregEffectiveDtAsSaved = value.PregEffectiveDt
-            ret.PregEffectiveDtDate = value.PregEffectiveDt.Value.Date
+            ret.PregEffectiveDtDate = value.PregEffectiveDt.Value.ToLocalTime.Date
         Else
             ret.PregEffectiveDt = value.PregEffectiveDt
             ret.PregEffectiveDtAsSaved = value.PregEffectiveDt
@@ -490,7 +490,7 @@ Public Class CertificationSnapshotTranslator
         If (value.ExpectedDeliveryDt IsNot Nothing) Then
             ret.ExpectedDeliveryDt = value.ExpectedDeliveryDt.Value.ToLocalTime()
             ret.ExpectedDeliveryDtAsSaved = value.ExpectedDeliveryDt
-            ret.ExpectedDeliveryDtDate = value.ExpectedDeliveryDt.Value.Date
+            ret.ExpectedDeliveryDtDate = value.ExpectedDeliveryDt.Value.ToLocalTime.Date
         Else
             ret.ExpectedDeliveryDt = value.ExpectedDeliveryDt
             ret.ExpectedDeliveryDtAsSaved = value.ExpectedDeliveryDt
@@ -504,7 +504,7 @@ Public Class CertificationSnapshotTranslator
         If (value.RiskRecordedDt IsNot Nothing) Then
             ret.RiskRecordedDt = value.RiskRecordedDt.Value.ToLocalTime()
             ret.RiskRecordedDtAsSaved = value.RiskRecordedDt
-            ret.RiskRecordedDtDate = value.RiskRecordedDt.Value.Date
+            ret.RiskRecordedDtDate = value.RiskRecordedDt.Value.ToLocalTime.Date
         Else
             ret.RiskRecordedDt = value.RiskRecordedDt
             ret.RiskRecordedDtAsSaved = value.RiskRecordedDt
@@ -533,7 +533,7 @@ Public Class CertificationSnapshotTranslator
         If (value.ResidencyRecordedDt IsNot Nothing) Then
             ret.ResidencyRecordedDt = value.ResidencyRecordedDt.Value.ToLocalTime()
             ret.ResidencyRecordedDtAsSaved = value.ResidencyRecordedDt
-            ret.ResidencyRecordedDtDate = value.ResidencyRecordedDt.Value.Date
+            ret.ResidencyRecordedDtDate = value.ResidencyRecordedDt.Value.ToLocalTime.Date
         Else
             ret.ResidencyRecordedDt = value.ResidencyRecordedDt
             ret.ResidencyRecordedDtAsSaved = value.ResidencyRecordedDt
@@ -543,7 +543,7 @@ Public Class CertificationSnapshotTranslator
         If (value.BFRecordedDt IsNot Nothing) Then
             ret.BFRecordedDt = value.BFRecordedDt.Value.ToLocalTime()
             ret.BFRecordedDtAsSaved = value.BFRecordedDt
-            ret.BFRecordedDtDate = value.BFRecordedDt.Value.Date
+            ret.BFRecordedDtDate = value.BFRecordedDt.Value.ToLocalTime.Date
         Else
             ret.BFRecordedDt = value.BFRecordedDt
             ret.BFRecordedDtAsSaved = value.BFRecordedDt
@@ -553,7 +553,7 @@ Public Class CertificationSnapshotTranslator
         If (value.LastMenstrualPeriod IsNot Nothing) Then
             ret.LastMenstrualPeriod = value.LastMenstrualPeriod.Value.ToLocalTime()
             ret.LastMenstrualPeriodAsSaved = value.LastMenstrualPeriod
-            ret.LastMenstrualPeriodDate = value.LastMenstrualPeriod.Value.Date
+            ret.LastMenstrualPeriodDate = value.LastMenstrualPeriod.Value.ToLocalTime.Date
         Else
             ret.LastMenstrualPeriod = value.LastMenstrualPeriod
             ret.LastMenstrualPeriodAsSaved = value.LastMenstrualPeriod
@@ -563,7 +563,7 @@ Public Class CertificationSnapshotTranslator
         If (value.BirthDt IsNot Nothing) Then
             ret.BirthDt = value.BirthDt.Value.ToLocalTime()
             ret.BirthDtAsSaved = value.BirthDt
-            ret.BirthDtDate = value.BirthDt.Value.Date
+            ret.BirthDtDate = value.BirthDt.Value.ToLocalTime.Date
         Else
             ret.BirthDt = value.BirthDt
             ret.BirthDtAsSaved = value.BirthDt

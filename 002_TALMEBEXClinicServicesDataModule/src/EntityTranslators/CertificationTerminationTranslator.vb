@@ -136,15 +136,15 @@ Namespace EntityTranslators
 			bo.OriginalValues.Add("CertTermReasonCd", value.CertTermReasonCd)
 			bo.RecordedDt = value.RecordedDt.ToLocalTime
 			bo.RecordedDtAsSaved = value.RecordedDt
-			' Taken from the saved value, not the local one: 02:00 UTC reads 21:00 the previous
-			' day at UTC-5, while this keeps the saved day.
-			bo.RecordedDtDate = value.RecordedDt.Date
+			' Taken from the local value, not the saved one: 02:00 UTC reads 21:00 the previous
+			' day at UTC-5, and this holds that previous day.
+			bo.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
 			' Dates are recorded in local form, as the entity holds them, so comparisons with
 			' edited values line up.
 			bo.OriginalValues.Add("RecordedDt", bo.RecordedDt)
 			bo.EffectiveDt = value.EffectiveDt.ToLocalTime
 			bo.EffectiveDtAsSaved = value.EffectiveDt
-			bo.EffectiveDtDate = value.EffectiveDt.Date
+			bo.EffectiveDtDate = value.EffectiveDt.ToLocalTime.Date
 			bo.OriginalValues.Add("EffectiveDt", bo.EffectiveDt)
 			bo.Stfp_ID = value.Stfp_ID
 			bo.OriginalValues.Add("Stfp_ID", value.Stfp_ID)
@@ -153,7 +153,7 @@ Namespace EntityTranslators
 			If (value.ReinstateDt.HasValue) Then
 				bo.ReinstateDt = value.ReinstateDt.Value.ToLocalTime
 				bo.ReinstateDtAsSaved = value.ReinstateDt
-				bo.ReinstateDtDate = value.ReinstateDt.Value.Date
+				bo.ReinstateDtDate = value.ReinstateDt.Value.ToLocalTime.Date
 			Else
 				bo.ReinstateDt = value.ReinstateDt
 				bo.ReinstateDtAsSaved = value.ReinstateDt

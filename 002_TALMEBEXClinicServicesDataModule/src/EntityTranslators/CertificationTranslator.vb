@@ -137,14 +137,13 @@ Namespace EntityTranslators
             bo.OriginalValues.Add("ID", value.ID)
             bo.StartDt = value.StartDt.ToLocalTime
             bo.StartDtAsSaved = value.StartDt
-            ' The Date fields keep the saved day, which can differ from the local day near
-            ' midnight.
-            bo.StartDtDate = value.StartDt.Date
+            ' The Date fields hold the local day, matching the local values shown.
+            bo.StartDtDate = value.StartDt.ToLocalTime.Date
             ' Date originals are stored in local form, matching the entity's date values.
             bo.OriginalValues.Add("StartDt", bo.StartDt)
             bo.CategoricalEligibilityEndDt = value.CategoricalEligibilityEndDt.ToLocalTime
             bo.CategoricalEligibilityEndDtAsSaved = value.CategoricalEligibilityEndDt
-            bo.CategoricalEligibilityEndDtDate = value.CategoricalEligibilityEndDt.Date
+            bo.CategoricalEligibilityEndDtDate = value.CategoricalEligibilityEndDt.ToLocalTime.Date
             bo.OriginalValues.Add("CategoricalEligibilityEndDt", bo.CategoricalEligibilityEndDt)
             bo.ApplicationTypeCd = value.ApplicationTypeCd
             bo.OriginalValues.Add("ApplicationTypeCd", value.ApplicationTypeCd)
@@ -170,11 +169,11 @@ Namespace EntityTranslators
             bo.LocalModifiedDate = value.ModifyDt.ToLocalTime.ToString("MM/dd/yyyy")
 			bo.CertificationEndDt = value.CertificationEndDt.ToLocalTime
 			bo.CertificationEndDtAsSaved = value.CertificationEndDt
-			bo.CertificationEndDtDate = value.CertificationEndDt.Date
+			bo.CertificationEndDtDate = value.CertificationEndDt.ToLocalTime.Date
 			bo.OriginalValues.Add("CertificationEndDt", bo.CertificationEndDt)
 			bo.OriginalCEDt = value.OriginalCEDt.ToLocalTime
 			bo.OriginalCEDtAsSaved = value.OriginalCEDt
-			bo.OriginalCEDtDate = value.OriginalCEDt.Date
+			bo.OriginalCEDtDate = value.OriginalCEDt.ToLocalTime.Date
 			bo.OriginalValues.Add("OriginalCEDt", bo.OriginalCEDt)
 
             'Certification Termination

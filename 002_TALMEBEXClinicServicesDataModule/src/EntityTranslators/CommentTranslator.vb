@@ -213,7 +213,7 @@ Namespace EntityTranslators
             ' for BusinessToService.
             returnValue.EffectiveDt = value.EffectiveDt.ToLocalTime
             returnValue.EffectiveDtAsSaved = value.EffectiveDt
-            returnValue.EffectiveDtDate = value.EffectiveDt.Date
+            returnValue.EffectiveDtDate = value.EffectiveDt.ToLocalTime.Date
             ' The original is recorded in local time, the same form as the editable EffectiveDt,
             ' so an untouched date compares equal.
             returnValue.OriginalValues.Add("EffectiveDt", returnValue.EffectiveDt)
@@ -244,7 +244,7 @@ Namespace EntityTranslators
             If value.AlertExpireDt.HasValue Then
                 returnValue.AlertExpireDt = value.AlertExpireDt.Value.ToLocalTime
                 returnValue.AlertExpireDtAsSaved = value.AlertExpireDt
-                returnValue.AlertExpireDtDate = value.AlertExpireDt.Value.Date
+                returnValue.AlertExpireDtDate = value.AlertExpireDt.Value.ToLocalTime.Date
             Else
                 returnValue.AlertExpireDt = value.AlertExpireDt
                 returnValue.AlertExpireDtAsSaved = value.AlertExpireDt

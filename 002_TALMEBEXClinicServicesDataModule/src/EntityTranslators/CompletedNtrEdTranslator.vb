@@ -224,7 +224,7 @@ Namespace EntityTranslators
             ' trip back.
             returnValue.RecordedDt = value.RecordedDt.ToLocalTime
             returnValue.RecordedDtAsSaved = value.RecordedDt
-            returnValue.RecordedDtDate = value.RecordedDt.Date
+            returnValue.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' The local-time value is recorded as the original, matching the form of the editable
             ' RecordedDt.
             returnValue.OriginalValues.Add("RecordedDt", returnValue.RecordedDt)

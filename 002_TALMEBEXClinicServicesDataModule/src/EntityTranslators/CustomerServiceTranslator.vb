@@ -204,7 +204,7 @@ Namespace EntityTranslators
 
             returnValue.RecordedDt = value.RecordedDt.ToLocalTime
             returnValue.RecordedDtAsSaved = value.RecordedDt
-            returnValue.RecordedDtDate = value.RecordedDt.Date
+            returnValue.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' The original is stored in local time, the same form as the editable RecordedDt.
             returnValue.OriginalValues.Add("RecordedDt", returnValue.RecordedDt)
 
@@ -246,7 +246,7 @@ Namespace EntityTranslators
             If value.ClosedDt.HasValue Then
                 returnValue.ClosedDt = value.ClosedDt.Value.ToLocalTime
                 returnValue.ClosedDtAsSaved = value.ClosedDt
-                returnValue.ClosedDtDate = value.ClosedDt.Value.Date
+                returnValue.ClosedDtDate = value.ClosedDt.Value.ToLocalTime.Date
             Else
                 returnValue.ClosedDt = value.ClosedDt
                 returnValue.ClosedDtAsSaved = value.ClosedDt

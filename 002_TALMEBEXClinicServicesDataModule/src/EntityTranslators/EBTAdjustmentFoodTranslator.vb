@@ -196,11 +196,11 @@ Public Class EBTAdjustmentFoodTranslator
             result.OriginalValues.Add("InsertStfpID", .InsertStfpID)
 
             ' The raw service value is kept in AsSaved for the comparison in BusinessToService.
-            ' The Date part is taken before the local conversion.
+            ' The Date part is taken after the local conversion.
             If Not .FirstUseDt Is Nothing Then
                 result.FirstUseDt = .FirstUseDt.Value.ToLocalTime
                 result.FirstUseDtAsSaved = .FirstUseDt
-                result.FirstUseDtDate = .FirstUseDt.Value.Date
+                result.FirstUseDtDate = .FirstUseDt.Value.ToLocalTime.Date
             Else
                 result.FirstUseDt = .FirstUseDt
                 result.FirstUseDtAsSaved = .FirstUseDt
@@ -213,7 +213,7 @@ Public Class EBTAdjustmentFoodTranslator
             If Not .LastUseDt Is Nothing Then
                 result.LastUseDt = .LastUseDt.Value.ToLocalTime
                 result.LastUseDtAsSaved = .LastUseDt
-                result.LastUseDtDate = .LastUseDt.Value.Date
+                result.LastUseDtDate = .LastUseDt.Value.ToLocalTime.Date
             Else
                 result.LastUseDt = .LastUseDt
                 result.LastUseDtAsSaved = .LastUseDt

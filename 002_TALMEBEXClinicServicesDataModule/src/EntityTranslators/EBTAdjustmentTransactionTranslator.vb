@@ -208,11 +208,11 @@ Public Class EBTAdjustmentTransactionTranslator
             result.OriginalValues.Add("TransTypeCd", .TransTypeCd)
 
             ' AsSaved keeps the service value for the comparison in BusinessToService; the Date
-            ' part is taken before the local conversion.
+            ' part is taken after the local conversion.
             If Not .TransactionDt Is Nothing Then
                 result.TransactionDt = .TransactionDt.Value.ToLocalTime
                 result.TransactionDtAsSaved = .TransactionDt
-                result.TransactionDtDate = .TransactionDt.Value.Date
+                result.TransactionDtDate = .TransactionDt.Value.ToLocalTime.Date
             Else
                 result.TransactionDt = .TransactionDt
                 result.TransactionDtAsSaved = .TransactionDt
@@ -225,7 +225,7 @@ Public Class EBTAdjustmentTransactionTranslator
             If Not .SendDt Is Nothing Then
                 result.SendDt = .SendDt.Value.ToLocalTime
                 result.SendDtAsSaved = .SendDt
-                result.SendDtDate = .SendDt.Value.Date
+                result.SendDtDate = .SendDt.Value.ToLocalTime.Date
             Else
                 result.SendDt = .SendDt
                 result.SendDtAsSaved = .SendDt

@@ -227,9 +227,9 @@ Public Class EBTCardTransactionTranslator
         If (value.HotCardEffectiveDt.HasValue) Then
             result.HotCardEffectiveDt = value.HotCardEffectiveDt.Value.ToLocalTime
             ' AsSaved keeps the UTC value as received, so BusinessToService can tell whether the
-            ' local time was edited. The Date part is taken from the UTC value, not the local one.
+            ' local time was edited. The Date part is taken from the local value, not the UTC one.
             result.HotCardEffectiveDtAsSaved = value.HotCardEffectiveDt
-            result.HotCardEffectiveDtDate = value.HotCardEffectiveDt.Value.Date
+            result.HotCardEffectiveDtDate = value.HotCardEffectiveDt.Value.ToLocalTime.Date
         Else
             result.HotCardEffectiveDt = value.HotCardEffectiveDt
             result.HotCardEffectiveDtAsSaved = value.HotCardEffectiveDt
@@ -240,7 +240,7 @@ Public Class EBTCardTransactionTranslator
         If (value.TransactionDt.HasValue) Then
             result.TransactionDt = value.TransactionDt.Value.ToLocalTime
             result.TransactionDtAsSaved = value.TransactionDt
-            result.TransactionDtDate = value.TransactionDt.Value.Date
+            result.TransactionDtDate = value.TransactionDt.Value.ToLocalTime.Date
         Else
             result.TransactionDt = value.TransactionDt
             result.TransactionDtAsSaved = value.TransactionDt

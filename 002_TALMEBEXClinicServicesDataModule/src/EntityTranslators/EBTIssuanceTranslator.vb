@@ -156,9 +156,8 @@ Namespace EntityTranslators
             ' round trip in BusinessToService.
             result.IssueDt = value.IssueDt.ToLocalTime
             result.IssueDtAsSaved = value.IssueDt
-            ' Taken from the value as received, so near midnight it can differ from the local
-            ' IssueDt's day.
-            result.IssueDtDate = value.IssueDt.Date
+            ' Taken from the local value, so it matches the local IssueDt's day.
+            result.IssueDtDate = value.IssueDt.ToLocalTime.Date
             CType(result, cWICBusinessObject).OriginalValues.Add("IssueDt", result.IssueDt)
 
             result.ProrationOverrideCd = value.ProrationOverrideCd
@@ -189,7 +188,7 @@ Namespace EntityTranslators
             If value.SendDt.HasValue Then
                 result.SendDt = value.SendDt.Value.ToLocalTime
                 result.SendDtAsSaved = value.SendDt
-                result.SendDtDate = value.SendDt.Value.Date
+                result.SendDtDate = value.SendDt.Value.ToLocalTime.Date
             Else
                 result.SendDt = value.SendDt
                 result.SendDtAsSaved = value.SendDt

@@ -159,15 +159,15 @@ Namespace EntityTranslators
 
             result.FirstUseDt = value.FirstUseDt.ToLocalTime
             result.FirstUseDtAsSaved = value.FirstUseDt
-            ' The date part comes from the value as received, not the local one, so near midnight
-            ' it can fall on a different day than FirstUseDt.
-            result.FirstUseDtDate = value.FirstUseDt.Date
+            ' The date part comes from the local value, not the one as received, so it falls on
+            ' the same day as FirstUseDt.
+            result.FirstUseDtDate = value.FirstUseDt.ToLocalTime.Date
             ' Recorded in local time so it compares directly with what the screen holds.
             CType(result, cWICBusinessObject).OriginalValues.Add("FirstUseDt", result.FirstUseDt)
 
             result.LastUseDt = value.LastUseDt.ToLocalTime
             result.LastUseDtAsSaved = value.LastUseDt
-            result.LastUseDtDate = value.LastUseDt.Date
+            result.LastUseDtDate = value.LastUseDt.ToLocalTime.Date
             CType(result, cWICBusinessObject).OriginalValues.Add("LastUseDt", result.LastUseDt)
 
             Return result

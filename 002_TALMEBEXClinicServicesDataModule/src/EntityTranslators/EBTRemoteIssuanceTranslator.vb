@@ -188,9 +188,8 @@ Namespace EntityTranslators
 
             result.IssueDt = value.IssueDt.ToLocalTime
             result.IssueDtAsSaved = value.IssueDt
-            ' Taken from the value as received, so near midnight it can differ from the local
-            ' IssueDt's day.
-            result.IssueDtDate = value.IssueDt.Date
+            ' Taken from the local value, so it matches the local IssueDt's day.
+            result.IssueDtDate = value.IssueDt.ToLocalTime.Date
             ' Recorded in local time to match the screen value.
             CType(result, cWICBusinessObject).OriginalValues.Add("IssueDt", result.IssueDt)
 
@@ -199,7 +198,7 @@ Namespace EntityTranslators
             If value.SentAvailableDt.HasValue Then
                 result.SentAvailableDt = value.SentAvailableDt.Value.ToLocalTime
                 result.SentAvailableDtAsSaved = value.SentAvailableDt
-                result.SentAvailableDtDate = value.SentAvailableDt.Value.Date
+                result.SentAvailableDtDate = value.SentAvailableDt.Value.ToLocalTime.Date
             Else
                 result.SentAvailableDt = value.SentAvailableDt
                 result.SentAvailableDtAsSaved = value.SentAvailableDt
@@ -212,7 +211,7 @@ Namespace EntityTranslators
             If value.CancelDt.HasValue Then
                 result.CancelDt = value.CancelDt.Value.ToLocalTime
                 result.CancelDtAsSaved = value.CancelDt
-                result.CancelDtDate = value.CancelDt.Value.Date
+                result.CancelDtDate = value.CancelDt.Value.ToLocalTime.Date
             Else
                 result.CancelDt = value.CancelDt
                 result.CancelDtAsSaved = value.CancelDt

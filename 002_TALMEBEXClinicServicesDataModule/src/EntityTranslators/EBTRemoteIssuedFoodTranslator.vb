@@ -154,15 +154,15 @@ Public Class EBTRemoteIssuedFoodTranslator
         target.LocalInsertDt = value.InsertDt.ToLocalTime
         target.FirstUseDt = value.FirstUseDt.ToLocalTime
         target.FirstUseDtAsSaved = value.FirstUseDt
-        ' This is the date part of the stored value, not the local one, so near midnight it can be
-        ' a day away from FirstUseDt.
-        target.FirstUseDtDate = value.FirstUseDt.Date()
+        ' This is the date part of the local value, not the stored one, so it matches the day of
+        ' FirstUseDt.
+        target.FirstUseDtDate = value.FirstUseDt.ToLocalTime.Date()
         ' The local value is recorded, matching FirstUseDt. InsertDt, by contrast, is recorded as
         ' stored.
         target.OriginalValues.Add("FirstUseDt", target.FirstUseDt)
         target.LastUseDt = value.LastUseDt.ToLocalTime
         target.LastUseDtAsSaved = value.LastUseDt
-        target.LastUseDtDate = value.LastUseDt.Date()
+        target.LastUseDtDate = value.LastUseDt.ToLocalTime.Date()
         target.OriginalValues.Add("LastUseDt", target.LastUseDt)
 
         Return target

@@ -146,9 +146,9 @@ Public Class EBTUndistributedFoodTranslator
         target.OriginalValues.Add("Quantity", value.Quantity)
         target.FirstUseDt = value.FirstUseDt.ToLocalTime
         target.FirstUseDtAsSaved = value.FirstUseDt
-        ' This is the date part of the stored value, not the local one, so it can be a day away
-        ' from FirstUseDt.
-        target.FirstUseDtDate = value.FirstUseDt.Date()
+        ' This is the date part of the local value, not the stored one, so it matches the day of
+        ' FirstUseDt.
+        target.FirstUseDtDate = value.FirstUseDt.ToLocalTime.Date()
         target.OriginalValues.Add("FirstUseDt", target.FirstUseDt)
         target.InsertDt = value.InsertDt
         target.OriginalValues.Add("InsertDt", value.InsertDt)

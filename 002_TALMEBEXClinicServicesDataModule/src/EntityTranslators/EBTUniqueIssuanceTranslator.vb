@@ -128,8 +128,8 @@ Public Class EBTUniqueIssuanceTranslator
         target.OriginalValues.Add("EBTI_ID", value.EBTI_ID)
         target.FirstUseDt = value.FirstUseDt.ToLocalTime
         target.FirstUseDtAsSaved = value.FirstUseDt
-        ' This is the date part of the stored value, not the local one.
-        target.FirstUseDtDate = value.FirstUseDt.Date()
+        ' This is the date part of the local value, not the stored one.
+        target.FirstUseDtDate = value.FirstUseDt.ToLocalTime.Date()
         target.OriginalValues.Add("FirstUseDt", target.FirstUseDt)
         target.InsertStfpID = value.InsertStfpID
         target.OriginalValues.Add("InsertStfpID", value.InsertStfpID)

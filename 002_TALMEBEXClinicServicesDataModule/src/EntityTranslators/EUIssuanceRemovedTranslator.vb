@@ -160,11 +160,11 @@ Public Class EUIssuanceRemovedTranslator
         target.PRx_ID = value.PRx_ID
         target.OriginalValues.Add("PRx_ID", value.PRx_ID)
         ' A missing date stays Nothing in all three fields rather than becoming a default
-        ' DateTime. When present, the date part comes from the stored value, not the local one.
+        ' DateTime. When present, the date part comes from the local value, not the stored one.
         If value.CreateDt.HasValue Then
             target.CreateDt = value.CreateDt.Value.ToLocalTime
             target.CreateDtAsSaved = value.CreateDt
-            target.CreateDtDate = value.CreateDt.Value.Date()
+            target.CreateDtDate = value.CreateDt.Value.ToLocalTime.Date()
         Else
             target.CreateDt = value.CreateDt
             target.CreateDtAsSaved = value.CreateDt
@@ -175,7 +175,7 @@ Public Class EUIssuanceRemovedTranslator
         If value.FirstUseDt.HasValue Then
             target.FirstUseDt = value.FirstUseDt.Value.ToLocalTime
             target.FirstUseDtAsSaved = value.FirstUseDt
-            target.FirstUseDtDate = value.FirstUseDt.Value.Date()
+            target.FirstUseDtDate = value.FirstUseDt.Value.ToLocalTime.Date()
         Else
             target.FirstUseDt = value.FirstUseDt
             target.FirstUseDtAsSaved = value.FirstUseDt
@@ -186,7 +186,7 @@ Public Class EUIssuanceRemovedTranslator
         If value.LastUseDt.HasValue Then
             target.LastUseDt = value.LastUseDt.Value.ToLocalTime
             target.LastUseDtAsSaved = value.LastUseDt
-            target.LastUseDtDate = value.LastUseDt.Value.Date()
+            target.LastUseDtDate = value.LastUseDt.Value.ToLocalTime.Date()
         Else
             target.LastUseDt = value.LastUseDt
             target.LastUseDtAsSaved = value.LastUseDt

@@ -312,13 +312,13 @@ Namespace EntityTranslators
             t.OriginalValues.Add("CashValueVoucherIn", value.CashValueVoucherIn)
             ' Dates come from the service and are shown in local time. The AsSaved field keeps the
             ' received value so BusinessToService can tell whether the user changed it. The Date
-            ' field is taken from the received value, not the local one. Near midnight it can
-            ' therefore fall on a different day than the local time: 02:00 UTC at UTC-5 shows as
-            ' 21:00 the previous day.
+            ' field is taken from the local value, not the received one, so it falls on the day
+            ' shown: 02:00 UTC at UTC-5 shows as 21:00 the previous day, and the Date field holds
+            ' that previous day.
             If value.CreateDt.HasValue Then
                 t.CreateDt = value.CreateDt.Value.ToLocalTime
                 t.CreateDtAsSaved = value.CreateDt
-                t.CreateDtDate = value.CreateDt.Value.Date
+                t.CreateDtDate = value.CreateDt.Value.ToLocalTime.Date
             Else
                 t.CreateDt = value.CreateDt
                 t.CreateDtAsSaved = value.CreateDt
@@ -331,7 +331,7 @@ Namespace EntityTranslators
             If value.ExpirationDt.HasValue Then
                 t.ExpirationDt = value.ExpirationDt.Value.ToLocalTime
                 t.ExpirationDtAsSaved = value.ExpirationDt
-                t.ExpirationDtDate = value.ExpirationDt.Value.Date
+                t.ExpirationDtDate = value.ExpirationDt.Value.ToLocalTime.Date
             Else
                 t.ExpirationDt = value.ExpirationDt
                 t.ExpirationDtAsSaved = value.ExpirationDt
@@ -341,7 +341,7 @@ Namespace EntityTranslators
             If value.FirstUseDt.HasValue Then
                 t.FirstUseDt = value.FirstUseDt.Value.ToLocalTime
                 t.FirstUseDtAsSaved = value.FirstUseDt
-                t.FirstUseDtDate = value.FirstUseDt.Value.Date
+                t.FirstUseDtDate = value.FirstUseDt.Value.ToLocalTime.Date
             Else
                 t.FirstUseDt = value.FirstUseDt
                 t.FirstUseDtAsSaved = value.FirstUseDt
@@ -351,7 +351,7 @@ Namespace EntityTranslators
             If value.LastUseDt.HasValue Then
                 t.LastUseDt = value.LastUseDt.Value.ToLocalTime
                 t.LastUseDtAsSaved = value.LastUseDt
-                t.LastUseDtDate = value.LastUseDt.Value.Date
+                t.LastUseDtDate = value.LastUseDt.Value.ToLocalTime.Date
             Else
                 t.LastUseDt = value.LastUseDt
                 t.LastUseDtAsSaved = value.LastUseDt
@@ -361,7 +361,7 @@ Namespace EntityTranslators
             If value.RedemptionDt.HasValue Then
                 t.RedemptionDt = value.RedemptionDt.Value.ToLocalTime
                 t.RedemptionDtAsSaved = value.RedemptionDt
-                t.RedemptionDtDate = value.RedemptionDt.Value.Date
+                t.RedemptionDtDate = value.RedemptionDt.Value.ToLocalTime.Date
             Else
                 t.RedemptionDt = value.RedemptionDt
                 t.RedemptionDtAsSaved = value.RedemptionDt
@@ -371,7 +371,7 @@ Namespace EntityTranslators
             If value.VoidDt.HasValue Then
                 t.VoidDt = value.VoidDt.Value.ToLocalTime
                 t.VoidDtAsSaved = value.VoidDt
-                t.VoidDtDate = value.VoidDt.Value.Date
+                t.VoidDtDate = value.VoidDt.Value.ToLocalTime.Date
             Else
                 t.VoidDt = value.VoidDt
                 t.VoidDtAsSaved = value.VoidDt
@@ -381,7 +381,7 @@ Namespace EntityTranslators
             If value.BankExtractDt.HasValue Then
                 t.BankExtractDt = value.BankExtractDt.Value.ToLocalTime
                 t.BankExtractDtAsSaved = value.BankExtractDt
-                t.BankExtractDtDate = value.BankExtractDt.Value.Date
+                t.BankExtractDtDate = value.BankExtractDt.Value.ToLocalTime.Date
             Else
                 t.BankExtractDt = value.BankExtractDt
                 t.BankExtractDtAsSaved = value.BankExtractDt
@@ -391,7 +391,7 @@ Namespace EntityTranslators
             If value.BankRejectDt.HasValue Then
                 t.BankRejectDt = value.BankRejectDt.Value.ToLocalTime
                 t.BankRejectDtAsSaved = value.BankRejectDt
-                t.BankRejectDtDate = value.BankRejectDt.Value.Date
+                t.BankRejectDtDate = value.BankRejectDt.Value.ToLocalTime.Date
             Else
                 t.BankRejectDt = value.BankRejectDt
                 t.BankRejectDtAsSaved = value.BankRejectDt
@@ -401,7 +401,7 @@ Namespace EntityTranslators
             If value.BankPayRequestDt.HasValue Then
                 t.BankPayRequestDt = value.BankPayRequestDt.Value.ToLocalTime
                 t.BankPayRequestDtAsSaved = value.BankPayRequestDt
-                t.BankPayRequestDtDate = value.BankPayRequestDt.Value.Date
+                t.BankPayRequestDtDate = value.BankPayRequestDt.Value.ToLocalTime.Date
             Else
                 t.BankPayRequestDt = value.BankPayRequestDt
                 t.BankPayRequestDtAsSaved = value.BankPayRequestDt
@@ -411,7 +411,7 @@ Namespace EntityTranslators
             If value.RebateProcDt.HasValue Then
                 t.RebateProcDt = value.RebateProcDt.Value.ToLocalTime
                 t.RebateProcDtAsSaved = value.RebateProcDt
-                t.RebateProcDtDate = value.RebateProcDt.Value.Date
+                t.RebateProcDtDate = value.RebateProcDt.Value.ToLocalTime.Date
             Else
                 t.RebateProcDt = value.RebateProcDt
                 t.RebateProcDtAsSaved = value.RebateProcDt

@@ -175,9 +175,8 @@ Namespace EntityTranslators
             If value.RecordedDt IsNot Nothing Then
                 bus.RecordedDt = value.RecordedDt.Value.ToLocalTime
                 bus.RecordedDtAsSaved = value.RecordedDt
-                ' RecordedDtDate is the date part of the stored value, taken before any local
-                ' conversion.
-                bus.RecordedDtDate = value.RecordedDt.Value.Date
+                ' RecordedDtDate is the date part of the value after local conversion.
+                bus.RecordedDtDate = value.RecordedDt.Value.ToLocalTime.Date
             Else
                 bus.RecordedDt = value.RecordedDt
                 bus.RecordedDtAsSaved = value.RecordedDt

@@ -181,12 +181,12 @@ Namespace EntityTranslators
             CType(bus, cWICBusinessObject).LocalInsertDt = value.InsertDt.ToLocalTime
             ' For each nullable date, the screen value is converted to local time and the AsSaved
             ' copy keeps the stored value for the comparison in BusinessToService. The Date field
-            ' is the date part of the stored value, taken before conversion. A missing date leaves
+            ' is the date part of the local value, taken after conversion. A missing date leaves
             ' all three fields as Nothing.
             If value.RedemptionDt IsNot Nothing Then
                 bus.RedemptionDt = value.RedemptionDt.Value.ToLocalTime
                 bus.RedemptionDtAsSaved = value.RedemptionDt
-                bus.RedemptionDtDate = value.RedemptionDt.Value.Date
+                bus.RedemptionDtDate = value.RedemptionDt.Value.ToLocalTime.Date
             Else
                 bus.RedemptionDt = value.RedemptionDt
                 bus.RedemptionDtAsSaved = value.RedemptionDt
@@ -197,7 +197,7 @@ Namespace EntityTranslators
             If value.BankExtractDt IsNot Nothing Then
                 bus.BankExtractDt = value.BankExtractDt.Value.ToLocalTime
                 bus.BankExtractDtAsSaved = value.BankExtractDt
-                bus.BankExtractDtDate = value.BankExtractDt.Value.Date
+                bus.BankExtractDtDate = value.BankExtractDt.Value.ToLocalTime.Date
             Else
                 bus.BankExtractDt = value.BankExtractDt
                 bus.BankExtractDtAsSaved = value.BankExtractDt
@@ -207,7 +207,7 @@ Namespace EntityTranslators
             If value.BankRejectDt IsNot Nothing Then
                 bus.BankRejectDt = value.BankRejectDt.Value.ToLocalTime
                 bus.BankRejectDtAsSaved = value.BankRejectDt
-                bus.BankRejectDtDate = value.BankRejectDt.Value.Date
+                bus.BankRejectDtDate = value.BankRejectDt.Value.ToLocalTime.Date
             Else
                 bus.BankRejectDt = value.BankRejectDt
                 bus.BankRejectDtAsSaved = value.BankRejectDt

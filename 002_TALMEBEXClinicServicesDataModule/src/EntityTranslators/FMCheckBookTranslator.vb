@@ -178,8 +178,8 @@ Namespace EntityTranslators
 
             item.RecordedDt = value.RecordedDt.ToLocalTime()
             item.RecordedDtAsSaved = value.RecordedDt
-            ' This is the date part of the stored value, not of the local one.
-            item.RecordedDtDate = value.RecordedDt.Date
+            ' This is the date part of the local value, not of the stored one.
+            item.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' Unlike the other entries, this records the local RecordedDt set above, so it must
             ' come after that conversion.
             item.OriginalValues.Add("RecordedDt", item.RecordedDt)

@@ -231,15 +231,15 @@ Namespace EntityTranslators
 
             returnValue.EffectiveDt = CType(value.EffectiveDt.ToLocalTime, DateTimeOffset)
             returnValue.EffectiveDtAsSaved = CType(value.EffectiveDt, DateTimeOffset)
-            ' Takes the day of the stored value, not of the local copy, so near midnight it can be
-            ' one day off from EffectiveDt.
-            returnValue.EffectiveDtDate = CType(value.EffectiveDt.Date, Date)
+            ' Takes the day of the local copy, not of the stored value, so it matches the day of
+            ' EffectiveDt.
+            returnValue.EffectiveDtDate = CType(value.EffectiveDt.ToLocalTime.Date, Date)
             returnValue.OriginalValues.Add("EffectiveDt", returnValue.EffectiveDt)
 
             If value.EndDt.HasValue Then
                 returnValue.EndDt = CType(value.EndDt.Value.ToLocalTime, DateTimeOffset)
                 returnValue.EndDtAsSaved = CType(value.EndDt, DateTimeOffset)
-                returnValue.EndDtDate = CType(value.EndDt.Value.Date, Date)
+                returnValue.EndDtDate = CType(value.EndDt.Value.ToLocalTime.Date, Date)
             Else
                 returnValue.EndDt = value.EndDt
                 returnValue.EndDtAsSaved = value.EndDt

@@ -202,9 +202,8 @@ Namespace EntityTranslators
 
             returnValue.RecordedDt = CType(value.RecordedDt.ToLocalTime, DateTimeOffset)
             returnValue.RecordedDtAsSaved = CType(value.RecordedDt, DateTimeOffset)
-            ' Uses the day of the stored value, which can differ from the local RecordedDt near
-            ' midnight.
-            returnValue.RecordedDtDate = CType(value.RecordedDt.Date, Date)
+            ' Uses the day of the local value, matching the local RecordedDt.
+            returnValue.RecordedDtDate = CType(value.RecordedDt.ToLocalTime.Date, Date)
             returnValue.OriginalValues.Add("RecordedDt", returnValue.RecordedDt)
 
             returnValue.CEUserSupplied = value.CEUserSupplied

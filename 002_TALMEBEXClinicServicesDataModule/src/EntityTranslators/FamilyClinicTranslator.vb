@@ -155,14 +155,14 @@ Namespace EntityTranslators
 
             returnValue.EffectiveDt = CType(value.EffectiveDt.ToLocalTime, DateTimeOffset)
             returnValue.EffectiveDtAsSaved = CType(value.EffectiveDt, DateTimeOffset)
-            ' Day of the stored value, not of the local EffectiveDt.
-            returnValue.EffectiveDtDate = CType(value.EffectiveDt.Date, Date)
+            ' Day of the local EffectiveDt, not of the stored value.
+            returnValue.EffectiveDtDate = CType(value.EffectiveDt.ToLocalTime.Date, Date)
             returnValue.OriginalValues.Add("EffectiveDt", returnValue.EffectiveDt)
 
             If value.EndDt.HasValue Then
                 returnValue.EndDt = CType(value.EndDt.Value.ToLocalTime, DateTimeOffset)
                 returnValue.EndDtAsSaved = CType(value.EndDt, DateTimeOffset)
-                returnValue.EndDtDate = CType(value.EndDt.Value.Date, Date)
+                returnValue.EndDtDate = CType(value.EndDt.Value.ToLocalTime.Date, Date)
             Else
                 returnValue.EndDt = value.EndDt
                 returnValue.EndDtAsSaved = value.EndDt

@@ -218,12 +218,12 @@ Namespace EntityTranslators
             dr.LocalModifiedDt = value.ModifyDt.ToLocalTime
             dr.LocalModifiedDate = value.ModifyDt.ToLocalTime.ToString("MM/dd/yyyy")
             ' ToLocalTime treats an Unspecified value as UTC. BirthDtAsSaved keeps the raw value
-            ' for the comparison in BusinessToService. BirthDtDate is taken from the raw value, so
-            ' its day can differ from BirthDt's.
+            ' for the comparison in BusinessToService. BirthDtDate is taken from the local value, so
+            ' its day matches BirthDt's.
             If value.BirthDt IsNot Nothing Then
                 dr.BirthDt = value.BirthDt.Value.ToLocalTime
                 dr.BirthDtAsSaved = value.BirthDt.Value
-                dr.BirthDtDate = value.BirthDt.Value.Date
+                dr.BirthDtDate = value.BirthDt.Value.ToLocalTime.Date
             Else
                 dr.BirthDt = value.BirthDt
                 dr.BirthDtAsSaved = value.BirthDt

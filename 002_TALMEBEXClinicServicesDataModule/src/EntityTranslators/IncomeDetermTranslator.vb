@@ -166,8 +166,8 @@ Namespace EntityTranslators
 
             item.RecordedDt = value.RecordedDt.ToLocalTime()
             item.RecordedDtAsSaved = value.RecordedDt
-            ' This takes the date of the stored value, not of the local RecordedDt.
-            item.RecordedDtDate = value.RecordedDt.Date
+            ' This takes the date of the local value, matching the local RecordedDt.
+            item.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' This stores the local RecordedDt, not the service value, so it must follow the
             ' conversion above.
             item.OriginalValues.Add("RecordedDt", item.RecordedDt)

@@ -212,12 +212,12 @@ Public Class IncomeFamilyTranslator
         dt.OriginalValues.Add("CardNr", value.CardNr)
 
         ' A present date is stored three ways: its local value in the plain field, the saved value
-        ' in AsSaved for use by BusinessToService, and its Date part taken from the saved value
-        ' before local conversion. An empty date leaves all three empty.
+        ' in AsSaved for use by BusinessToService, and its Date part taken from the local value
+        ' after conversion. An empty date leaves all three empty.
         If value.TransferAvailDtTm.HasValue Then
             dt.TransferAvailDtTm = value.TransferAvailDtTm.Value.ToLocalTime
             dt.TransferAvailDtTmAsSaved = value.TransferAvailDtTm
-            dt.TransferAvailDtTmDate = value.TransferAvailDtTm.Value.Date
+            dt.TransferAvailDtTmDate = value.TransferAvailDtTm.Value.ToLocalTime.Date
         Else
             dt.TransferAvailDtTm = value.TransferAvailDtTm
             dt.TransferAvailDtTmAsSaved = value.TransferAvailDtTm
@@ -229,7 +229,7 @@ Public Class IncomeFamilyTranslator
         If value.TransferFirstUseDt.HasValue Then
             dt.TransferFirstUseDt = value.TransferFirstUseDt.Value.ToLocalTime
             dt.TransferFirstUseDtAsSaved = value.TransferFirstUseDt
-            dt.TransferFirstUseDtDate = value.TransferFirstUseDt.Value.Date
+            dt.TransferFirstUseDtDate = value.TransferFirstUseDt.Value.ToLocalTime.Date
         Else
             dt.TransferFirstUseDt = value.TransferFirstUseDt
             dt.TransferFirstUseDtAsSaved = value.TransferFirstUseDt
@@ -240,7 +240,7 @@ Public Class IncomeFamilyTranslator
         If value.TransferLastUseDt.HasValue Then
             dt.TransferLastUseDt = value.TransferLastUseDt.Value.ToLocalTime
             dt.TransferLastUseDtAsSaved = value.TransferLastUseDt
-            dt.TransferLastUseDtDate = value.TransferLastUseDt.Value.Date
+            dt.TransferLastUseDtDate = value.TransferLastUseDt.Value.ToLocalTime.Date
         Else
             dt.TransferLastUseDt = value.TransferLastUseDt
             dt.TransferLastUseDtAsSaved = value.TransferLastUseDt
@@ -251,12 +251,12 @@ Public Class IncomeFamilyTranslator
 
         dt.EffectiveDt = value.EffectiveDt.ToLocalTime
         dt.EffectiveDtAsSaved = value.EffectiveDt
-        dt.EffectiveDtDate = value.EffectiveDt.Date
+        dt.EffectiveDtDate = value.EffectiveDt.ToLocalTime.Date
         dt.OriginalValues.Add("EffectiveDt", dt.EffectiveDt)
         If value.EndDt.HasValue Then
             dt.EndDt = value.EndDt.Value.ToLocalTime
             dt.EndDtAsSaved = value.EndDt
-            dt.EndDtDate = value.EndDt.Value.Date
+            dt.EndDtDate = value.EndDt.Value.ToLocalTime.Date
         Else
             dt.EndDt = value.EndDt
             dt.EndDtAsSaved = value.EndDt

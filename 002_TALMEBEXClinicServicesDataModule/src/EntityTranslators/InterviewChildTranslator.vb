@@ -380,9 +380,9 @@ Namespace EntityTranslators
 
 			t.RecordedDt = value.RecordedDt.ToLocalTime
 			t.RecordedDtAsSaved = value.RecordedDt
-			' RecordedDtDate takes the date of the raw service value, not of the local-time
-			' RecordedDt.
-			t.RecordedDtDate = value.RecordedDt.Date
+			' RecordedDtDate takes the date of the local-time RecordedDt, not of the raw service
+			' value.
+			t.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
 			' Unlike the other fields, the original is recorded from the local-time RecordedDt,
 			' not the raw service value, so it compares against what the screen holds.
 			t.OriginalValues.Add("RecordedDt", t.RecordedDt)

@@ -271,9 +271,9 @@ Namespace EntityTranslators
             obj.RecordedDt = value.RecordedDt.ToLocalTime()
             ' The cInterview validation rule ValidatePostCloseRecInteractionDate() needs the RecordedDt inArgs to be the RecordedDt when the interview was last saved 
             obj.RecordedDtAsSaved = value.RecordedDt
-            ' RecordedDtDate is the date part of the stored value, not of the local RecordedDt set
-            ' above. The two dates can differ when the local offset crosses midnight.
-            obj.RecordedDtDate = value.RecordedDt.Date
+            ' RecordedDtDate is the date part of the local value, the same day as the RecordedDt set
+            ' above.
+            obj.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' The value in Original Values for RecordedDt must match the value for cInterview RecordedDt
             obj.OriginalValues.Add("RecordedDt", obj.RecordedDt)
 

@@ -281,11 +281,10 @@ Namespace EntityTranslators
             If (value.LastPregnancyEndDt.HasValue) Then
                 ' The business value is converted to local time, and AsSaved keeps the service
                 ' value for the comparison in BusinessToService. The Date part comes from the
-                ' saved value, not the local one, so near midnight it can be one day off from the
-                ' local date.
+                ' local value, not the saved one, so it matches the local date.
                 businessObject.LastPregnancyEndDt = New Nullable(Of DateTimeOffset)(value.LastPregnancyEndDt.Value.ToLocalTime())
                 businessObject.LastPregnancyEndDtAsSaved = value.LastPregnancyEndDt
-                businessObject.LastPregnancyEndDtDate = value.LastPregnancyEndDt.Value.Date
+                businessObject.LastPregnancyEndDtDate = value.LastPregnancyEndDt.Value.ToLocalTime.Date
             Else
                 businessObject.LastPregnancyEndDt = value.LastPregnancyEndDt
                 businessObject.LastPregnancyEndDtAsSaved = value.LastPregnancyEndDt
@@ -298,7 +297,7 @@ Namespace EntityTranslators
             businessObject.OriginalValues.Add("ExclusiveBFIn", value.ExclusiveBFIn)
             businessObject.RecordedDt = value.RecordedDt.ToLocalTime()
             businessObject.RecordedDtAsSaved = value.RecordedDt
-            businessObject.RecordedDtDate = value.RecordedDt.Date
+            businessObject.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' The snapshot holds the local-time value, matching the business property, as for
             ' LastPregnancyEndDt.
             businessObject.OriginalValues.Add("RecordedDt", businessObject.RecordedDt)

@@ -173,16 +173,16 @@ Public Class MedicalDocumentationTranslator
         retProduct.LocalModifiedDate = value.ModifyDt.ToLocalTime.ToString("MM/dd/yyyy")
         retProduct.EffectiveDt = value.EffectiveDt.ToLocalTime
         retProduct.EffectiveDtAsSaved = value.EffectiveDt
-        ' The date part is taken before local conversion, so it can differ from the local date
+        ' The date part is taken after local conversion, so it matches the local date
         ' shown in EffectiveDt.
-        retProduct.EffectiveDtDate = value.EffectiveDt.Date
+        retProduct.EffectiveDtDate = value.EffectiveDt.ToLocalTime.Date
         ' Unlike the audit fields, the original value recorded here is the local-time one,
         ' matching what the screen compares against.
         retProduct.OriginalValues.Add("EffectiveDt", retProduct.EffectiveDt)
         If value.SpclForRenewDt.HasValue Then
             retProduct.SpclForRenewDt = value.SpclForRenewDt.Value.ToLocalTime
             retProduct.SpclForRenewDtAsSaved = value.SpclForRenewDt
-            retProduct.SpclForRenewDtDate = value.SpclForRenewDt.Value.Date
+            retProduct.SpclForRenewDtDate = value.SpclForRenewDt.Value.ToLocalTime.Date
         Else
             retProduct.SpclForRenewDt = value.SpclForRenewDt
             retProduct.SpclForRenewDtAsSaved = value.SpclForRenewDt

@@ -193,10 +193,10 @@ Public Class MotorVoterTranslator
         motorVoter.LocalModifiedDate = value.ModifyDt.ToLocalTime.ToString("MM/dd/yyyy")
 
         ' RecordedDt is shown in local time, and RecordedDtAsSaved keeps the service value for
-        ' BusinessToService. RecordedDtDate is the date part of the service value.
+        ' BusinessToService. RecordedDtDate is the date part of the local value.
         motorVoter.RecordedDt = value.RecordedDt.ToLocalTime
         motorVoter.RecordedDtAsSaved = value.RecordedDt
-        motorVoter.RecordedDtDate = value.RecordedDt.Date
+        motorVoter.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
         ' Stored in local time to match the displayed RecordedDt when edits are compared.
         motorVoter.OriginalValues.Add("RecordedDt", motorVoter.RecordedDt)
 

@@ -239,11 +239,11 @@ Public Class ParticipantCarePlanTranslator
         carePlan.OriginalValues.Add("Referral", value.Referral)
 
         ' RecordedDt is the local value for display. RecordedDtAsSaved keeps the service value for
-        ' the check in BusinessToService. RecordedDtDate is the date part of the service value,
-        ' not of the local one.
+        ' the check in BusinessToService. RecordedDtDate is the date part of the local value,
+        ' not of the service one.
         carePlan.RecordedDt = value.RecordedDt.ToLocalTime
         carePlan.RecordedDtAsSaved = value.RecordedDt
-        carePlan.RecordedDtDate = value.RecordedDt.Date
+        carePlan.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
         ' The original is stored in local time so it matches the displayed RecordedDt when edits
         ' are compared.
         carePlan.OriginalValues.Add("RecordedDt", carePlan.RecordedDt)

@@ -210,9 +210,9 @@ Namespace EntityTranslators
             ' in BusinessToService.
             part_HearingDO.AppealDt = value.AppealDt.ToLocalTime()
             part_HearingDO.AppealDtAsSaved = value.AppealDt
-            ' The date part comes from the service value, not the local one. For example, 02:00 at
-            ' +00:00 is 21:00 the day before at -05:00, yet this keeps the +00:00 day.
-            part_HearingDO.AppealDtDate = value.AppealDt.Date
+            ' The date part comes from the local value, not the service one. For example, 02:00 at
+            ' +00:00 is 21:00 the day before at -05:00, and this holds that day before.
+            part_HearingDO.AppealDtDate = value.AppealDt.ToLocalTime.Date
             ' The original is recorded as the local value so it compares directly with the shown
             ' field.
             part_HearingDO.OriginalValues.Add("AppealDt", part_HearingDO.AppealDt)
@@ -220,7 +220,7 @@ Namespace EntityTranslators
             If value.HearingDt.HasValue Then
                 part_HearingDO.HearingDt = value.HearingDt.Value.ToLocalTime()
                 part_HearingDO.HearingDtAsSaved = value.HearingDt
-                part_HearingDO.HearingDtDate = value.HearingDt.Value.Date
+                part_HearingDO.HearingDtDate = value.HearingDt.Value.ToLocalTime.Date
             Else
                 ' With no date, the shown value, the saved value and the date part are all
                 ' Nothing.
@@ -233,7 +233,7 @@ Namespace EntityTranslators
             If value.ClosedDt.HasValue Then
                 part_HearingDO.ClosedDt = value.ClosedDt.Value.ToLocalTime()
                 part_HearingDO.ClosedDtAsSaved = value.ClosedDt
-                part_HearingDO.ClosedDtDate = value.ClosedDt.Value.Date
+                part_HearingDO.ClosedDtDate = value.ClosedDt.Value.ToLocalTime.Date
             Else
                 part_HearingDO.ClosedDt = value.ClosedDt
                 part_HearingDO.ClosedDtAsSaved = value.ClosedDt
@@ -244,7 +244,7 @@ Namespace EntityTranslators
             If value.OutcomeDt.HasValue Then
                 part_HearingDO.OutcomeDt = value.OutcomeDt.Value.ToLocalTime()
                 part_HearingDO.OutcomeDtAsSaved = value.OutcomeDt
-                part_HearingDO.OutcomeDtDate = value.OutcomeDt.Value.Date
+                part_HearingDO.OutcomeDtDate = value.OutcomeDt.Value.ToLocalTime.Date
             Else
                 part_HearingDO.OutcomeDt = value.OutcomeDt
                 part_HearingDO.OutcomeDtAsSaved = value.OutcomeDt

@@ -194,7 +194,7 @@ Namespace EntityTranslators
             If value.ConfirmationDt.HasValue Then
                 part_IdentityDO.ConfirmationDt = value.ConfirmationDt.Value.ToLocalTime()
                 part_IdentityDO.ConfirmationDtAsSaved = value.ConfirmationDt
-                part_IdentityDO.ConfirmationDtDate = value.ConfirmationDt.Value.Date
+                part_IdentityDO.ConfirmationDtDate = value.ConfirmationDt.Value.ToLocalTime.Date
             Else
                 part_IdentityDO.ConfirmationDt = value.ConfirmationDt
                 part_IdentityDO.ConfirmationDtAsSaved = value.ConfirmationDt
@@ -205,8 +205,8 @@ Namespace EntityTranslators
             ''convert timezone
             part_IdentityDO.RecordedDt = value.RecordedDt.ToLocalTime()
             part_IdentityDO.RecordedDtAsSaved = value.RecordedDt
-            ' Date part of the service value, which can differ from the local day.
-            part_IdentityDO.RecordedDtDate = value.RecordedDt.Date
+            ' Date part of the local value, so it is the local day.
+            part_IdentityDO.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             part_IdentityDO.OriginalValues.Add("RecordedDt", part_IdentityDO.RecordedDt)
 
             part_IdentityDO.UseHIECd = value.UseHIECd

@@ -121,9 +121,9 @@ Namespace EntityTranslators
 			' which BusinessToService needs to spot an unedited date.
 			returnValue.RecordedDt = value.RecordedDt.ToLocalTime
 			returnValue.RecordedDtAsSaved = value.RecordedDt
-			' RecordedDtDate is the stored value's day, not the local day, so near midnight it can
-			' differ from the date of RecordedDt.
-			returnValue.RecordedDtDate = value.RecordedDt.Date
+			' RecordedDtDate is the local day, not the stored value's day, so it matches the date of
+			' RecordedDt.
+			returnValue.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
 			returnValue.OriginalValues.Add("RecordedDt", returnValue.RecordedDt)
 			Return returnValue
 		End Function

@@ -132,7 +132,7 @@ Namespace EntityTranslators
             ' Shown and edited in local time; the saved value is kept for the way back.
             ret.EndDt = value.EndDt.ToLocalTime()
             ret.EndDtAsSaved = value.EndDt
-            ret.EndDtDate = value.EndDt.Date
+            ret.EndDtDate = value.EndDt.ToLocalTime.Date
             ret.OriginalValues.Add("EndDt", ret.EndDt)
             ret.InsertStfpID = value.InsertStfpID
             ret.OriginalValues.Add("InsertStfpID", value.InsertStfpID)

@@ -256,9 +256,9 @@ Namespace EntityTranslators
             If value.EffectiveEndDt.HasValue Then
                 businessObject.EffectiveEndDt = value.EffectiveEndDt.Value.ToLocalTime
                 businessObject.EffectiveEndDtAsSaved = value.EffectiveEndDt
-                ' This holds the date part of the saved UTC value, not the local one. Near
-                ' midnight it can differ from the day shown in EffectiveEndDt.
-                businessObject.EffectiveEndDtDate = value.EffectiveEndDt.Value.Date
+                ' This holds the date part of the local value, not the saved UTC one, so it
+                ' matches the day shown in EffectiveEndDt.
+                businessObject.EffectiveEndDtDate = value.EffectiveEndDt.Value.ToLocalTime.Date
             Else
                 businessObject.EffectiveEndDt = value.EffectiveEndDt
                 businessObject.EffectiveEndDtAsSaved = value.EffectiveEndDt
@@ -273,13 +273,13 @@ Namespace EntityTranslators
             ' converts it to local time and compares it with this field.
             businessObject.EffectiveBegDt = value.EffectiveBegDt.ToLocalTime()
             businessObject.EffectiveBegDtAsSaved = value.EffectiveBegDt
-            businessObject.EffectiveBegDtDate = value.EffectiveBegDt.Date
+            businessObject.EffectiveBegDtDate = value.EffectiveBegDt.ToLocalTime.Date
             businessObject.OriginalValues.Add("EffectiveBegDt", businessObject.EffectiveBegDt)
 
             If value.TailoredDt.HasValue Then
                 businessObject.TailoredDt = value.TailoredDt.Value.ToLocalTime
                 businessObject.TailoredDtAsSaved = value.TailoredDt
-                businessObject.TailoredDtDate = value.TailoredDt.Value.Date
+                businessObject.TailoredDtDate = value.TailoredDt.Value.ToLocalTime.Date
             Else
                 businessObject.TailoredDt = value.TailoredDt
                 businessObject.TailoredDtAsSaved = value.TailoredDt

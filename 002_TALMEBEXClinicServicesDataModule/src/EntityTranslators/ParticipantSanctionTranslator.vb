@@ -150,13 +150,13 @@ Namespace EntityTranslators
             ret.LocalModifiedDate = value.ModifyDt.ToLocalTime().ToString("MM/dd/yyyy")
             ret.StartDt = value.StartDt.ToLocalTime()
             ret.StartDtAsSaved = value.StartDt
-            ' The date part comes from the saved offset, not from local time.
-            ret.StartDtDate = value.StartDt.Date
+            ' The date part comes from local time, not from the saved offset.
+            ret.StartDtDate = value.StartDt.ToLocalTime.Date
             ' The original is the local value, the same form the screen edits.
             ret.OriginalValues.Add("StartDt", ret.StartDt)
             ret.EndDt = value.EndDt.ToLocalTime()
             ret.EndDtAsSaved = value.EndDt
-            ret.EndDtDate = value.EndDt.Date
+            ret.EndDtDate = value.EndDt.ToLocalTime.Date
             ret.OriginalValues.Add("EndDt", ret.EndDt)
 
             Return ret

@@ -143,10 +143,10 @@ Namespace EntityTranslators
             ret.LocalModifiedDt = value.ModifyDt.ToLocalTime()
             ret.LocalModifiedDate = value.ModifyDt.ToLocalTime().ToString("MM/dd/yyyy")
             ' ScannedDtTm is local for editing, ScannedDtTmAsSaved keeps the value as returned for
-            ' BusinessToService, and ScannedDtTmDate is the date in the saved offset.
+            ' BusinessToService, and ScannedDtTmDate is the date in local time.
             ret.ScannedDtTm = value.ScannedDtTm.ToLocalTime()
             ret.ScannedDtTmAsSaved = value.ScannedDtTm
-            ret.ScannedDtTmDate = value.ScannedDtTm.Date
+            ret.ScannedDtTmDate = value.ScannedDtTm.ToLocalTime.Date
             ' Stored as the local value so it matches what the screen holds.
             ret.OriginalValues.Add("ScannedDtTm", ret.ScannedDtTm)
             ret.BFam_ID = value.BFam_ID

@@ -120,10 +120,10 @@ Namespace EntityTranslators
             ' back.
             ret.LocalInsertDt = value.InsertDt.ToLocalTime()
             ' RecordedDtAsSaved is what restores the offset on save; RecordedDtDate is taken in
-            ' the saved offset, so it can differ from the local date near midnight.
+            ' local time, so it matches the local date.
             ret.RecordedDt = value.RecordedDt.ToLocalTime()
             ret.RecordedDtAsSaved = value.RecordedDt
-            ret.RecordedDtDate = value.RecordedDt.Date
+            ret.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ' Original is the local value the screen shows.
             ret.OriginalValues.Add("RecordedDt", ret.RecordedDt)
 

@@ -126,8 +126,8 @@ Namespace EntityTranslators
             If value.CollectedDt.HasValue Then
                 ret.CollectedDt = value.CollectedDt.Value.ToLocalTime()
                 ret.CollectedDtAsSaved = value.CollectedDt
-                ' Date in the saved offset, not local time.
-                ret.CollectedDtDate = value.CollectedDt.Value.Date
+                ' Date in local time, not the saved offset.
+                ret.CollectedDtDate = value.CollectedDt.Value.ToLocalTime.Date
             Else
                 ret.CollectedDt = value.CollectedDt
                 ret.CollectedDtAsSaved = value.CollectedDt

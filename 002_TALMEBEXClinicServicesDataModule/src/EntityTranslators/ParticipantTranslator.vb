@@ -390,13 +390,13 @@ Public Class ParticipantTranslator
         ' One stored date fills three fields. The edited field gets local time for display and
         ' editing. AsSaved keeps the stored value untouched, so BusinessToService can spot an
         ' unchanged date and send it back exactly. The Date field takes the calendar day of the
-        ' stored value, not of the local one. Example: a stored 03:00 on a machine five hours
-        ' behind UTC gives an edited value of 22:00 on the day before, while the Date field keeps
-        ' the stored day.
+        ' local value, not of the stored one. Example: a stored 03:00 on a machine five hours
+        ' behind UTC gives an edited value of 22:00 on the day before, and the Date field holds
+        ' that day before too.
         If value.FosterChildDt.HasValue Then
             _result.FosterChildDt = value.FosterChildDt.Value.ToLocalTime()
             _result.FosterChildDtAsSaved = value.FosterChildDt
-            _result.FosterChildDtDate = value.FosterChildDt.Value.Date
+            _result.FosterChildDtDate = value.FosterChildDt.Value.ToLocalTime.Date
         Else
             ' With no stored date, the edited field and AsSaved are both Nothing.
             ' BusinessToService treats that pair as unchanged.
@@ -414,7 +414,7 @@ Public Class ParticipantTranslator
         If value.FosterChildChangeDt.HasValue Then
             _result.FosterChildChangeDt = value.FosterChildChangeDt.Value.ToLocalTime()
             _result.FosterChildChangeDtAsSaved = value.FosterChildChangeDt
-            _result.FosterChildChangeDtDate = value.FosterChildChangeDt.Value.Date
+            _result.FosterChildChangeDtDate = value.FosterChildChangeDt.Value.ToLocalTime.Date
         Else
             _result.FosterChildChangeDt = value.FosterChildChangeDt
             _result.FosterChildChangeDtAsSaved = value.FosterChildChangeDt
@@ -425,7 +425,7 @@ Public Class ParticipantTranslator
         If value.ChildCertificationDt.HasValue Then
             _result.ChildCertificationDt = value.ChildCertificationDt.Value.ToLocalTime()
             _result.ChildCertificationDtAsSaved = value.ChildCertificationDt
-            _result.ChildCertificationDtDate = value.ChildCertificationDt.Value.Date
+            _result.ChildCertificationDtDate = value.ChildCertificationDt.Value.ToLocalTime.Date
         Else
             _result.ChildCertificationDt = value.ChildCertificationDt
             _result.ChildCertificationDtAsSaved = value.ChildCertificationDt
@@ -436,7 +436,7 @@ Public Class ParticipantTranslator
         If value.ExpectedBirthDt.HasValue Then
             _result.ExpectedBirthDt = value.ExpectedBirthDt.Value.ToLocalTime()
             _result.ExpectedBirthDtAsSaved = value.ExpectedBirthDt
-            _result.ExpectedBirthDtDate = value.ExpectedBirthDt.Value.Date
+            _result.ExpectedBirthDtDate = value.ExpectedBirthDt.Value.ToLocalTime.Date
         Else
             _result.ExpectedBirthDt = value.ExpectedBirthDt
             _result.ExpectedBirthDtAsSaved = value.ExpectedBirthDt

@@ -109,7 +109,7 @@ Namespace EntityTranslators
             ' Shown and edited in local time; the saved value is kept for the way back.
             ret.RecordedDt = value.RecordedDt.ToLocalTime()
             ret.RecordedDtAsSaved = value.RecordedDt
-            ret.RecordedDtDate = value.RecordedDt.Date
+            ret.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
             ret.OriginalValues.Add("RecordedDt", ret.RecordedDt)
             ret.InsertStfpID = value.InsertStfpID
             ret.OriginalValues.Add("InsertStfpID", value.InsertStfpID)

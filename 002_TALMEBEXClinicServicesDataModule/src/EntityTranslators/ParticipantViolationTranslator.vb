@@ -125,7 +125,7 @@ Namespace EntityTranslators
             ' Shown and edited in local time; the saved value is kept for the way back.
             ret.ViolationDt = value.ViolationDt.ToLocalTime()
             ret.ViolationDtAsSaved = value.ViolationDt
-            ret.ViolationDtDate = value.ViolationDt.Date
+            ret.ViolationDtDate = value.ViolationDt.ToLocalTime.Date
             ret.OriginalValues.Add("ViolationDt", ret.ViolationDt)
             ret.InsertStfpID = value.InsertStfpID
             ret.OriginalValues.Add("InsertStfpID", value.InsertStfpID)

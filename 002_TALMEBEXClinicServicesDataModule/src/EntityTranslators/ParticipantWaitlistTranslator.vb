@@ -119,7 +119,7 @@ Namespace EntityTranslators
             ' Shown and edited in local time; the saved value is kept for the way back.
             ret.EffectiveDt = value.EffectiveDt.ToLocalTime()
             ret.EffectiveDtAsSaved = value.EffectiveDt
-            ret.EffectiveDtDate = value.EffectiveDt.Date
+            ret.EffectiveDtDate = value.EffectiveDt.ToLocalTime.Date
             ret.OriginalValues.Add("EffectiveDt", ret.EffectiveDt)
             ret.InsertStfpID = value.InsertStfpID
             ret.OriginalValues.Add("InsertStfpID", value.InsertStfpID)

@@ -324,11 +324,11 @@ Namespace EntityTranslators
 
 
             ' The view holds local time, and the AsSaved copy keeps the value as loaded for
-            ' comparison on the way back. The Date copy takes the day from the saved value, not
-            ' the local one.
+            ' comparison on the way back. The Date copy takes the day from the local value, not
+            ' the saved one.
             retVal.EffectiveDt = value.EffectiveDt.ToLocalTime()
             retVal.EffectiveDtAsSaved = value.EffectiveDt
-            retVal.EffectiveDtDate = value.EffectiveDt.Date
+            retVal.EffectiveDtDate = value.EffectiveDt.ToLocalTime.Date
             ' save the original values
             retVal.OriginalValues.Add("EffectiveDt", retVal.EffectiveDt)
 
@@ -336,7 +336,7 @@ Namespace EntityTranslators
 
                 retVal.LastMenstrualPeriod = value.LastMenstrualPeriod.Value.ToLocalTime()
                 retVal.LastMenstrualPeriodAsSaved = value.LastMenstrualPeriod
-                retVal.LastMenstrualPeriodDate = value.LastMenstrualPeriod.Value.Date
+                retVal.LastMenstrualPeriodDate = value.LastMenstrualPeriod.Value.ToLocalTime.Date
 
             Else
                 ' An empty date leaves the shown value, the saved copy and the date part all
@@ -353,7 +353,7 @@ Namespace EntityTranslators
 
                 retVal.ExpectedDeliveryDt = value.ExpectedDeliveryDt.Value.ToLocalTime()
                 retVal.ExpectedDeliveryDtAsSaved = value.ExpectedDeliveryDt
-                retVal.ExpectedDeliveryDtDate = value.ExpectedDeliveryDt.Value.Date
+                retVal.ExpectedDeliveryDtDate = value.ExpectedDeliveryDt.Value.ToLocalTime.Date
 
             Else
                 retVal.ExpectedDeliveryDt = value.ExpectedDeliveryDt
@@ -368,7 +368,7 @@ Namespace EntityTranslators
 
                 retVal.ActualDeliveryDt = value.ActualDeliveryDt.Value.ToLocalTime()
                 retVal.ActualDeliveryDtAsSaved = value.ActualDeliveryDt
-                retVal.ActualDeliveryDtDate = value.ActualDeliveryDt.Value.Date
+                retVal.ActualDeliveryDtDate = value.ActualDeliveryDt.Value.ToLocalTime.Date
 
             Else
                 retVal.ActualDeliveryDt = value.ActualDeliveryDt
@@ -383,7 +383,7 @@ Namespace EntityTranslators
 
                 retVal.BFPCNextContactDt = value.BFPCNextContactDt.Value.ToLocalTime()
                 retVal.BFPCNextContactDtAsSaved = value.BFPCNextContactDt
-                retVal.BFPCNextContactDtDate = value.BFPCNextContactDt.Value.Date
+                retVal.BFPCNextContactDtDate = value.BFPCNextContactDt.Value.ToLocalTime.Date
 
             Else
                 retVal.BFPCNextContactDt = value.BFPCNextContactDt
@@ -398,7 +398,7 @@ Namespace EntityTranslators
 
                 retVal.BFPCExitDt = value.BFPCExitDt.Value.ToLocalTime()
                 retVal.BFPCExitDtAsSaved = value.BFPCExitDt
-                retVal.BFPCExitDtDate = value.BFPCExitDt.Value.Date
+                retVal.BFPCExitDtDate = value.BFPCExitDt.Value.ToLocalTime.Date
 
             Else
                 retVal.BFPCExitDt = value.BFPCExitDt

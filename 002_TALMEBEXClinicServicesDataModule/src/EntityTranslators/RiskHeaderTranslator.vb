@@ -201,9 +201,9 @@ Namespace EntityTranslators
             ' against.
             result.RecordedDt = value.RecordedDt.ToLocalTime
             result.RecordedDtAsSaved = value.RecordedDt
-            ' The date part is cut from the UTC value, so near midnight it can be a day off from
-            ' the local RecordedDt.
-            result.RecordedDtDate = value.RecordedDt.Date()
+            ' The date part is cut from the local value, so it matches the day of the local
+            ' RecordedDt.
+            result.RecordedDtDate = value.RecordedDt.ToLocalTime.Date()
             result.OriginalValues.Add("RecordedDt", result.RecordedDt)
 
             ' A missing HRResolvedDt leaves the local value, the saved value and the date part all
@@ -211,7 +211,7 @@ Namespace EntityTranslators
             If value.HRResolvedDt.HasValue Then
                 result.HRResolvedDt = value.HRResolvedDt.Value.ToLocalTime
                 result.HRResolvedDtAsSaved = value.HRResolvedDt
-                result.HRResolvedDtDate = value.HRResolvedDt.Value.Date()
+                result.HRResolvedDtDate = value.HRResolvedDt.Value.ToLocalTime.Date()
             Else
                 result.HRResolvedDt = value.HRResolvedDt
                 result.HRResolvedDtAsSaved = value.HRResolvedDt

@@ -121,7 +121,7 @@ Namespace EntityTranslators
 			ret.ScannedDtTm = value.ScannedDtTm.ToLocalTime()
 			' Kept so BusinessToService can tell whether the local time was edited.
 			ret.ScannedDtTmAsSaved = value.ScannedDtTm
-			ret.ScannedDtTmDate = value.ScannedDtTm.Date
+			ret.ScannedDtTmDate = value.ScannedDtTm.ToLocalTime.Date
 			ret.OriginalValues.Add("ScannedDtTm", ret.ScannedDtTm)
 			ret.DocumentImage = value.DocumentImage
 			ret.OriginalValues.Add("DocumentImage", value.DocumentImage)

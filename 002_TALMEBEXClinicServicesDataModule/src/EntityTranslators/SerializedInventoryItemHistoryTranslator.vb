@@ -119,7 +119,7 @@ Namespace EntityTranslators
 			ret.OriginalValues.Add("ID", value.ID)
 			ret.RecordedDt = value.RecordedDt.ToLocalTime()
 			ret.RecordedDtAsSaved = value.RecordedDt
-			ret.RecordedDtDate = value.RecordedDt.Date
+			ret.RecordedDtDate = value.RecordedDt.ToLocalTime.Date
 			ret.OriginalValues.Add("RecordedDt", ret.RecordedDt)
 			ret.SII_ID = value.SII_ID
 			ret.OriginalValues.Add("SII_ID", value.SII_ID)
@@ -146,7 +146,7 @@ Namespace EntityTranslators
 			If value.DueDt IsNot Nothing Then
 				ret.DueDt = value.DueDt.Value.ToLocalTime
 				ret.DueDtAsSaved = value.DueDt
-				ret.DueDtDate = value.DueDt.Value.Date
+				ret.DueDtDate = value.DueDt.Value.ToLocalTime.Date
 			Else
 				ret.DueDt = value.DueDt
 				ret.DueDtAsSaved = value.DueDt

@@ -285,10 +285,10 @@ Namespace EntityTranslators
             If value.RecordedDt.HasValue Then
                 businessObject.RecordedDt = value.RecordedDt.Value.ToLocalTime
                 businessObject.RecordedDtAsSaved = value.RecordedDt
-                ' The day is taken from the received value, not the local one. Near midnight it
-                ' can differ by a day from RecordedDt, for example 02:00 UTC received, 21:00 the
-                ' day before at UTC-5.
-                businessObject.RecordedDtDate = value.RecordedDt.Value.Date
+                ' The day is taken from the local value, not the received one, so it matches
+                ' RecordedDt: for example 02:00 UTC received is 21:00 the day before at UTC-5, and
+                ' the day is that day before.
+                businessObject.RecordedDtDate = value.RecordedDt.Value.ToLocalTime.Date
             Else
                 businessObject.RecordedDt = value.RecordedDt
                 businessObject.RecordedDtAsSaved = value.RecordedDt
@@ -301,7 +301,7 @@ Namespace EntityTranslators
             If value.FirstUseDt.HasValue Then
                 businessObject.FirstUseDt = value.FirstUseDt.Value.ToLocalTime
                 businessObject.FirstUseDtAsSaved = value.FirstUseDt
-                businessObject.FirstUseDtDate = value.FirstUseDt.Value.Date
+                businessObject.FirstUseDtDate = value.FirstUseDt.Value.ToLocalTime.Date
             Else
                 businessObject.FirstUseDt = value.FirstUseDt
                 businessObject.FirstUseDtAsSaved = value.FirstUseDt
@@ -312,7 +312,7 @@ Namespace EntityTranslators
             If value.LastUseDt.HasValue Then
                 businessObject.LastUseDt = value.LastUseDt.Value.ToLocalTime
                 businessObject.LastUseDtAsSaved = value.LastUseDt
-                businessObject.LastUseDtDate = value.LastUseDt.Value.Date
+                businessObject.LastUseDtDate = value.LastUseDt.Value.ToLocalTime.Date
             Else
                 businessObject.LastUseDt = value.LastUseDt
                 businessObject.LastUseDtAsSaved = value.LastUseDt
@@ -323,7 +323,7 @@ Namespace EntityTranslators
             If value.CertificationEndDt.HasValue Then
                 businessObject.CertificationEndDt = value.CertificationEndDt.Value.ToLocalTime
                 businessObject.CertificationEndDtAsSaved = value.CertificationEndDt
-                businessObject.CertificationEndDtDate = value.CertificationEndDt.Value.Date
+                businessObject.CertificationEndDtDate = value.CertificationEndDt.Value.ToLocalTime.Date
             Else
                 businessObject.CertificationEndDt = value.CertificationEndDt
                 businessObject.CertificationEndDtAsSaved = value.CertificationEndDt
@@ -334,7 +334,7 @@ Namespace EntityTranslators
             If value.CategoricalEligibilityEndDt.HasValue Then
                 businessObject.CategoricalEligibilityEndDt = value.CategoricalEligibilityEndDt.Value.ToLocalTime
                 businessObject.CategoricalEligibilityEndDtAsSaved = value.CategoricalEligibilityEndDt
-                businessObject.CategoricalEligibilityEndDtDate = value.CategoricalEligibilityEndDt.Value.Date
+                businessObject.CategoricalEligibilityEndDtDate = value.CategoricalEligibilityEndDt.Value.ToLocalTime.Date
             Else
                 businessObject.CategoricalEligibilityEndDt = value.CategoricalEligibilityEndDt
                 businessObject.CategoricalEligibilityEndDtAsSaved = value.CategoricalEligibilityEndDt
@@ -345,7 +345,7 @@ Namespace EntityTranslators
             If value.BirthDt.HasValue Then
                 businessObject.BirthDt = value.BirthDt.Value.ToLocalTime
                 businessObject.BirthDtAsSaved = value.BirthDt
-                businessObject.BirthDtDate = value.BirthDt.Value.Date
+                businessObject.BirthDtDate = value.BirthDt.Value.ToLocalTime.Date
             Else
                 businessObject.BirthDt = value.BirthDt
                 businessObject.BirthDtAsSaved = value.BirthDt

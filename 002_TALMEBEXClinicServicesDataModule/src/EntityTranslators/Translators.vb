@@ -170,10 +170,10 @@ Namespace EntityTranslators
                 businessEntity.CreateDt = value.CreateDt.Value.ToLocalTime
                 'If possible save the original create date to avoid any time zone presentation issues.
                 businessEntity.CreateDtAsSaved = value.CreateDt
-                ' The date part is taken from the loaded value before local conversion. Near
-                ' midnight it can differ from the shown local date. Example at UTC-5: 02:00 on a
-                ' given day is shown as 21:00 the day before, but this keeps the later day.
-                businessEntity.CreateDtDate = value.CreateDt.Value.Date
+                ' The date part is taken from the loaded value after local conversion, so it
+                ' matches the shown local date. Example at UTC-5: 02:00 on a
+                ' given day is shown as 21:00 the day before, and this holds that day before.
+                businessEntity.CreateDtDate = value.CreateDt.Value.ToLocalTime.Date
             Else
                 businessEntity.CreateDt = value.CreateDt
                 businessEntity.CreateDtAsSaved = value.CreateDt
@@ -187,7 +187,7 @@ Namespace EntityTranslators
                 businessEntity.FirstUseDt = value.FirstUseDt.Value.ToLocalTime
                 'If possible save the original FirstUse date to avoid any time zone presentation issues.
                 businessEntity.FirstUseDtAsSaved = value.FirstUseDt
-                businessEntity.FirstUseDtDate = value.FirstUseDt.Value.Date
+                businessEntity.FirstUseDtDate = value.FirstUseDt.Value.ToLocalTime.Date
             Else
                 businessEntity.FirstUseDt = value.FirstUseDt
                 businessEntity.FirstUseDtAsSaved = value.FirstUseDt
@@ -198,7 +198,7 @@ Namespace EntityTranslators
                 businessEntity.LastUseDt = value.LastUseDt.Value.ToLocalTime
                 'If possible save the original LastUse date to avoid any time zone presentation issues.
                 businessEntity.LastUseDtAsSaved = value.LastUseDt
-                businessEntity.LastUseDtDate = value.LastUseDt.Value.Date
+                businessEntity.LastUseDtDate = value.LastUseDt.Value.ToLocalTime.Date
             Else
                 businessEntity.LastUseDt = value.LastUseDt
                 businessEntity.LastUseDtAsSaved = value.LastUseDt
@@ -346,9 +346,9 @@ Namespace EntityTranslators
                 businessEntity.FirstUseDt = value.FirstUseDt.Value.ToLocalTime
                 'If possible save the original FirstUse date to avoid any time zone presentation issues.
                 businessEntity.FirstUseDtAsSaved = value.FirstUseDt
-                ' The date part is taken from the loaded value, not the local one, so near
-                ' midnight it can differ from the shown date.
-                businessEntity.FirstUseDtDate = value.FirstUseDt.Value.Date
+                ' The date part is taken from the local value, not the loaded one, so it
+                ' matches the shown date.
+                businessEntity.FirstUseDtDate = value.FirstUseDt.Value.ToLocalTime.Date
             Else
                 businessEntity.FirstUseDt = value.FirstUseDt
                 businessEntity.FirstUseDtAsSaved = value.FirstUseDt
@@ -360,7 +360,7 @@ Namespace EntityTranslators
                 businessEntity.LastUseDt = value.LastUseDt.Value.ToLocalTime
                 'If possible save the original LastUse date to avoid any time zone presentation issues.
                 businessEntity.LastUseDtAsSaved = value.LastUseDt
-                businessEntity.LastUseDtDate = value.LastUseDt.Value.Date
+                businessEntity.LastUseDtDate = value.LastUseDt.Value.ToLocalTime.Date
             Else
                 businessEntity.LastUseDt = value.LastUseDt
                 businessEntity.LastUseDtAsSaved = value.LastUseDt

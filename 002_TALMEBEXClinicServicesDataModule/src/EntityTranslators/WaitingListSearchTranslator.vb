@@ -160,13 +160,13 @@ Namespace EntityTranslators
             retValue.OriginalValues.Add("Priority", value.Priority)
 
             ' EffectiveDtAsSaved holds the service value for the comparison in BusinessToService.
-            ' EffectiveDtDate is the date of the unconverted value, so it can differ from the
+            ' EffectiveDtDate is the date of the converted value, so it matches the
             ' local date. For example, 02:00 UTC on the 5th shows as 21:00 on the 4th at UTC-5,
-            ' while EffectiveDtDate stays the 5th.
+            ' and EffectiveDtDate is the 4th too.
             If value.EffectiveDt.HasValue Then
                 retValue.EffectiveDt = value.EffectiveDt.Value.ToLocalTime()
                 retValue.EffectiveDtAsSaved = value.EffectiveDt
-                retValue.EffectiveDtDate = value.EffectiveDt.Value.Date
+                retValue.EffectiveDtDate = value.EffectiveDt.Value.ToLocalTime.Date
             Else
                 retValue.EffectiveDt = value.EffectiveDt
                 retValue.EffectiveDtAsSaved = value.EffectiveDt
@@ -180,7 +180,7 @@ Namespace EntityTranslators
             If value.EndDate.HasValue Then
                 retValue.EndDate = value.EndDate.Value.ToLocalTime()
                 retValue.EndDateAsSaved = value.EndDate
-                retValue.EndDateDate = value.EndDate.Value.Date
+                retValue.EndDateDate = value.EndDate.Value.ToLocalTime.Date
             Else
                 retValue.EndDate = value.EndDate
                 retValue.EndDateAsSaved = value.EndDate
