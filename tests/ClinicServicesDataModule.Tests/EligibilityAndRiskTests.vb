@@ -42,6 +42,19 @@ Public Class EligibilityAndRiskTests
         Assert.Equal(CShort(3), diego.HighestRiskPriority)
     End Sub
 
+    ''' <summary>
+    ''' A risk header that was never updated shows the day it was inserted, and no user, as its last change.
+    ''' </summary>
+    <Fact>
+    Public Sub ARiskHeaderNeverUpdatedShowsItsInsertDayAsItsLastChange()
+        Dim ana As cParticipant = LoadedFamily.Participant(LoadedFamily.Load(1001), 100101)
+        Dim header As cRiskHeader = ana.CurrentRiskHeader
+        Assert.Null(header.UpdateDt)
+
+        Assert.Equal(header.InsertDt.ToLocalTime().ToString("MM/dd/yyyy"), header.MyModifiedDate)
+        Assert.Equal(String.Empty, header.MyModifiedUser)
+    End Sub
+
     <Fact>
     Public Sub ProofsAreMissingWhenTheirCodeOrRecordIsMissing()
         Dim service = LoadedFamily.Load(1001)
