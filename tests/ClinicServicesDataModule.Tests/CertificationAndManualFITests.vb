@@ -34,6 +34,36 @@ Public Class CertificationAndManualFITests
         Assert.Null(service.GetCertificationSnapshotByFamilyMemberId(New Guid("fe000000-0000-0000-0000-000000100102"), participant.LatestCertification))
     End Sub
 
+    ''' <summary>
+    ''' A snapshot stored without a certification category reads as an empty category.
+    ''' </summary>
+    <Fact>
+    Public Sub ASnapshotWithoutACategoryCodeHasAnEmptyCategory()
+        Dim service As IClinicServicesDataModuleService = CreateService()
+        service.GetCertificationSnapshotByFamilyMemberId(Ana)
+
+        Dim snapshot As cCertificationSnapshot = service.CertificationSnapshotDataSetEntity.cCertificationSnapshotList.Single()
+        Assert.Null(snapshot.CertificationCategoryCd)
+        Assert.Equal(String.Empty, snapshot.CertificationCategory)
+    End Sub
+
+    ''' <summary>
+    ''' The previous certification is the one that ended before the current certification started.
+    ''' </summary>
+    <Fact>
+    Public Sub ThePreviousCertificationIsTheOneEndedBeforeTheCurrentStarted()
+        Dim participant As cParticipant = LoadedFamily.Participant(LoadedFamily.Load(1001), 100101)
+        Dim current As cCertification = participant.CurrentCertification
+        Assert.Null(participant.PreviousCertification)
+
+        Dim older As New cCertification(True, current.App_ID) With {
+            .ApplicationTypeCd = "REG", .StartDt = current.StartDt.AddMonths(-12), .CertificationEndDt = current.StartDt.AddDays(-1)}
+        participant.CurrentApplication.cCertificationList.Add(older)
+
+        Assert.Same(current, participant.CurrentCertification)
+        Assert.Same(older, participant.PreviousCertification)
+    End Sub
+
     <Fact>
     Public Sub FamilySaveSavesAChangedSnapshot()
         Dim service As IClinicServicesDataModuleService = CreateService()
