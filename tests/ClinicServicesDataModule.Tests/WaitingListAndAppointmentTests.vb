@@ -80,4 +80,22 @@ Public Class WaitingListAndAppointmentTests
         Assert.Equal("0", clinicServices.Appointments.Single().AppointmentStatusCd.Trim())
     End Sub
 
+    ''' <summary>
+    ''' The current appointment history is the latest appointment before today; one from today on is left out.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCurrentAppointmentHistoryIsTheLatestOneBeforeToday()
+        Dim clinicServices = Service()
+        clinicServices.GetBenefitFamily(1001)
+        Dim history = clinicServices.BenefitFamily.cAppointmentHistoryReadOnlyList
+        Assert.Contains(history, Function(h) h.StartTime < Date.Today)
+        Assert.Contains(history, Function(h) h.StartTime >= Date.Today)
+
+        Dim current As cAppointmentHistoryReadOnly = clinicServices.BenefitFamily.CurrentAppointmentHistory
+
+        Assert.NotNull(current)
+        Assert.True(current.StartTime < Date.Today)
+        Assert.Equal("CERT", current.AppointmentParticipantAppointmentTypeCd.Trim())
+    End Sub
+
 End Class
