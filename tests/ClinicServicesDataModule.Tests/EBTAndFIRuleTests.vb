@@ -49,6 +49,24 @@ Public Class EBTAndFIRuleTests
         Assert.Null(ebtCard.HotCardedDate)
     End Sub
 
+    ''' <summary>
+    ''' A hot card's reason is the one on its hot card transaction, not on a later balance inquiry,
+    ''' and the card's newest transaction is the latest one of its latest day.
+    ''' </summary>
+    <Fact>
+    Public Sub TheHotCardReasonComesFromTheHotCardTransactionNotALaterInquiry()
+        Dim ebtCard As cEBTCard = Card(1001)
+        AddTransaction(ebtCard, "SETP", Date.Today.AddMonths(-2))
+        AddTransaction(ebtCard, "HOTC", Date.Today.AddDays(-1))
+        ebtCard.cEBTCardTransactionList.Last().HotCardReasonCd = "LOST"
+        AddTransaction(ebtCard, "BALQ", Date.Today.AddHours(8))
+        AddTransaction(ebtCard, "BALQ", Date.Today.AddHours(10))
+
+        Assert.True(ebtCard.IsAHotCard)
+        Assert.Equal("LOST", ebtCard.HotCardReasonCode)
+        Assert.Equal(Date.Today.AddHours(10), ebtCard.MostRecentCardTransaction.TransactionDt.Value.DateTime)
+    End Sub
+
     <Theory>
     <InlineData(-1, True)>
     <InlineData(-6, False)>
