@@ -43,6 +43,33 @@ Public Class TranslatorAndStateTests
         Assert.Throws(Of InvalidOperationException)(Function() translator.Translate(Of BenefitFamilyDatasetEntity)(_service.BenefitFamilyDatasetEntity))
     End Sub
 
+    ''' <summary>
+    ''' Loading a family for EBT card operations removes the family translators it registered again.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadingAFamilyForEBTCardOperationsRemovesItsTranslators()
+        Dim translator As IEntityTranslatorService = _rootWorkItem.Services.Get(Of IEntityTranslatorService)(True)
+
+        Dim family As cBenefitFamilyDatasetEntity = _service.GetBenefitFamilyForEBTCardOperations(1002)
+
+        Assert.Equal(1002, family.cBenefitFamilyList.Single().FFFamilyID)
+        Assert.Throws(Of InvalidOperationException)(Function() translator.Translate(Of BenefitFamilyDatasetEntity)(family))
+    End Sub
+
+    ''' <summary>
+    ''' Retrieving participants removes the family translators again, also when the server answers with a message.
+    ''' </summary>
+    <Fact>
+    Public Sub RetrievingAMemberAlreadyInTheFamilyRemovesTheTranslators()
+        Dim translator As IEntityTranslatorService = _rootWorkItem.Services.Get(Of IEntityTranslatorService)(True)
+        _service.GetBenefitFamily(1001)
+
+        _service.RetrieveParticipants("100103", New Guid("11111111-0000-0000-0000-000000000001"))
+
+        Assert.Equal(3, _service.BenefitFamily.cFamilyMemberList.Count)
+        Assert.Throws(Of InvalidOperationException)(Function() translator.Translate(Of BenefitFamilyDatasetEntity)(_service.BenefitFamilyDatasetEntity))
+    End Sub
+
     Private Shared Function Sample(ByVal type As Type, ByVal which As Integer) As Object
         Dim valueType As Type = If(Nullable.GetUnderlyingType(type), type)
         If valueType Is GetType(Integer) Then Return 1000 + which
