@@ -159,6 +159,22 @@ Public Class FamilySaveTests
         Assert.Equal(3, _service.BenefitFamily.cFamilyMemberList.Count)
     End Sub
 
+    ''' <summary>
+    ''' Retrieving participants after a card change leaves that card on its income family once.
+    ''' </summary>
+    <Fact>
+    Public Sub RetrieveParticipantsAfterACardChangeKeepsTheCardOnceOnTheIncomeFamily()
+        _service.GetBenefitFamily(1001)
+        _service.GetEBTCardByCardNumber(6011000000001001D)
+        Dim card As cEBTCard = _service.EBTCardDataSetEntity.cEBTCardList.Single()
+        card.cEBTCardTransactionList.Add(New cEBTCardTransaction With {.ID = Guid.NewGuid(), .EBTC_ID = card.ID, .EBTTransactionTypeCd = "HOT", .HotCardReasonCd = "LOST"})
+
+        _service.RetrieveParticipants("100202", New Guid("11111111-0000-0000-0000-000000000001"))
+
+        Dim incomeFamily As cIncomeFamily = _service.BenefitFamily.cIncomeFamilyList.Single(Function(i) i.ID = card.IncF_ID.Value)
+        Assert.Equal({card.ID}, incomeFamily.cEBTCardList.Select(Function(c) c.ID).ToArray())
+    End Sub
+
     <Fact>
     Public Sub ClearEmptiesTheServiceAndPublishesTheClear()
         _service.GetBenefitFamily(1001)
