@@ -178,6 +178,28 @@ Public Class GrowthChartTests
         Assert.Contains(diego.HeightAges, Function(p) p.AnthroID = latest.ID)
     End Sub
 
+    ''' <summary>
+    ''' A child's measurement re-dated to before the second birthday moves to the infant chart when
+    ''' updated, and its weight is then shown in pounds and ounces as on the infant chart.
+    ''' </summary>
+    <Fact>
+    Public Sub AMeasurementRedatedBeforeTheSecondBirthdayShowsItsWeightInOunces()
+        Dim rootWorkItem As WorkItem = Nothing
+        Dim mai As cParticipant = LoadedFamily.Participant(LoadedFamily.Load(1002, rootWorkItem), 100203)
+        Dim growthData As IGrowthDataService = rootWorkItem.Services.Get(Of IGrowthDataService)(True)
+        mai.UpdateGrowthChartObjects(growthData)
+        Dim first As cAnthro = mai.cAnthroList.OrderBy(Function(a) a.CollectedDt).First()
+        Dim point As WeightAge = mai.WeightAges.First(Function(p) p.AnthroID = first.ID)
+        Assert.True(point.ChildChart)
+        Assert.Equal("24 - 1/2", point.WeightFraction)
+
+        first.CollectedDt = first.CollectedDt.Value.AddMonths(-1)
+        mai.UpdateGrowthChartObjects(first, growthData)
+
+        Assert.True(point.InfantChart)
+        Assert.Equal("24 - 8", point.WeightFraction)
+    End Sub
+
     <Fact>
     Public Sub DeletingOneMeasurementRemovesOnlyItsPoints()
         Dim rows As cGrowthDataReadOnlyList = Nothing
