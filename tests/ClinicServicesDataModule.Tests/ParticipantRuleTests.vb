@@ -134,4 +134,26 @@ Public Class ParticipantRuleTests
 
 #End Region
 
+#Region " Breastfeeding peer counselor contacts "
+
+    ''' <summary>
+    ''' The current and most recent peer counselor contact of a pregnancy is the newest one of the
+    ''' latest day, not the earliest contact of that day.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCurrentPeerCounselorContactIsTheNewestOfTheLatestDay()
+        _service.GetBenefitFamily(1002)
+        Dim linh As cParticipant = Member(100201)
+        Dim pregnancy As cPregnancy = linh.CurrentPregnancy
+        Dim latestDay As Date = Date.Today.AddDays(-1)
+        For Each recorded As Date In {latestDay.AddHours(9), latestDay.AddHours(15), latestDay.AddHours(-6)}
+            pregnancy.cBFPCContactList.Add(New cBFPCContact(True) With {.Preg_ID = pregnancy.ID, .RecordedDt = New DateTimeOffset(recorded), .ContactDt = New DateTimeOffset(recorded)})
+        Next
+
+        Assert.Equal(New DateTimeOffset(latestDay.AddHours(15)), linh.CurrentBFPCContact.RecordedDt)
+        Assert.Equal(New DateTimeOffset(latestDay.AddHours(15)), linh.MostRecentBFPCContact.RecordedDt)
+    End Sub
+
+#End Region
+
 End Class
