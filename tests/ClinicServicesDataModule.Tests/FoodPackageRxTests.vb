@@ -93,6 +93,28 @@ Public Class FoodPackageRxTests
         Assert.Equal({"4800"}, alerts.Select(Function(a) a.Number))
     End Sub
 
+    ''' <summary>Every quantity in a package that is not a whole number is reported, also after an earlier
+    ''' row of that package has already raised an alert.</summary>
+    <Theory>
+    <InlineData("Full")>
+    <InlineData("2/3")>
+    <InlineData("1/3")>
+    Public Sub EachFractionalQuantityIsReportedAfterAnEarlierAlert(ByVal level As String)
+        Dim service = LoadedFamily.Load(1001)
+        Dim ana As cParticipant = LoadedFamily.Participant(service, 100101)
+        Dim rx As cParticipantRX = ana.cParticipantRXList(0)
+        Dim package As DataSet = If(level = "Full", rx.RxFoodPackage, If(level = "2/3", rx.TwoThirdRxFoodPackage, rx.OneThirdRxFoodPackage))
+        Dim rows = package.Tables(0).Rows.Cast(Of DataRow)()
+        rows.First(Function(r) Suffix(r("ItemID")) = "0103")("F1") = 0.5D
+        rows.First(Function(r) Suffix(r("ItemID")) = "0104")("F1") = 1.5D
+        Dim alerts As New ClientList(Of Alert)
+
+        Assert.False(rx.VerifyExistingFoodPackage(ana, alerts, False))
+
+        Assert.Equal({"4824", "31043", "31043"}, alerts.Select(Function(a) a.Number))
+        Assert.EndsWith($"half gallon {level} Qty of 1.5 is not a whole number of Whole units.", alerts(2).Description)
+    End Sub
+
     <Theory>
     <InlineData(2, New Double() {3, 1, 1, 1, 2, 1, 1, 1, 47})>
     <InlineData(1, New Double() {2, 1, 1, 1, 1, 1, 1, 1, 47})>
