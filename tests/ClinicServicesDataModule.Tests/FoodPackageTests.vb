@@ -255,6 +255,28 @@ Public Class FoodPackageTests
         Assert.Equal("Multiples", rx.BFLevelDescription)
     End Sub
 
+    ''' <summary>
+    ''' A pregnant woman who breastfeeds only, and whose infant's newest interview says so, is described as
+    ''' exclusively breastfeeding.
+    ''' </summary>
+    <Fact>
+    Public Sub PregnantAndBreastfeedingRxIsDescribedByTheInfantsInterview()
+        _service.GetBenefitFamily(1001)
+        Dim ana As cParticipant = Member(100101)
+        Dim rx As cParticipantRX = ana.cParticipantRXList(0)
+        rx.PPro_ID = ProfileId(3)
+        rx.EffectiveBegDt = FirstOfMonth.AddMonths(1)
+        ana.cInterviewPregnantList.Add(New cInterviewPregnant(True, ana.ID) With {.ExclusiveBFIn = True})
+        Dim sofia As cParticipant = Member(100102)
+        Dim interview As cInterviewInfant = sofia.cBreastfeedingList(0).ConvertToInterview(Of cInterviewInfant)()
+        interview.BFActionCd = "EXCL"
+        sofia.cInterviewInfantList.Add(interview)
+
+        _service.TryAssignBFLevelDescription(ana, rx)
+
+        Assert.Equal("Exclusively Breastfeeding", rx.BFLevelDescription)
+    End Sub
+
     <Fact>
     Public Sub PastRxKeepsItsDescription()
         _service.GetBenefitFamily(1001)
@@ -301,6 +323,21 @@ Public Class FoodPackageTests
 
         Assert.False(created.ContainsKey("Diego Garcia"))
         Assert.Single(Member(100103).cParticipantRXList)
+    End Sub
+
+    ''' <summary>
+    ''' A tailored Rx is followed, like any other, by the Rx of the profile the child grows into.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateParticipantRxsAddsTheNextRxAfterATailoredRx()
+        Dim diego As cParticipant = DiegoTurningTwo()
+        diego.cParticipantRXList(0).Name = "Tailored " & diego.cParticipantRXList(0).Name
+
+        Dim created As Dictionary(Of String, Dictionary(Of Date, Boolean)) = _service.CreateParticipantRxs(True)
+
+        Assert.Contains("Diego Garcia", created.Keys)
+        Assert.True(created("Diego Garcia")(FirstOfMonth.AddMonths(1)))
+        Assert.Equal(ProfileId(52), diego.cParticipantRXList.Single(Function(r) r.isNew).PPro_ID)
     End Sub
 
     <Theory>
@@ -356,6 +393,35 @@ Public Class FoodPackageTests
         Assert.Equal(3D, Quantity(rx.TwoThirdRxFoodPackage, FormulaPowder))
         Assert.Equal(1D, Quantity(rx.OneThirdRxFoodPackage, FormulaPowder))
         Assert.Equal(5D, Quantity(previousRx.RxFoodPackage, FormulaPowder))
+    End Sub
+
+    ''' <summary>
+    ''' On paper, a raised cash-value voucher gets its new F columns right after its own, while the foods on
+    ''' later F columns keep their quantities and the columns stay named F1 to Fn.
+    ''' </summary>
+    <Fact>
+    Public Sub RaisingAPaperVoucherKeepsTheOtherFoodsOnTheirFIs()
+        Dim service = IssuanceDateTests.CreateRootWorkItemWith("System.FoodBenefitDeliveryMethod", "FI").Services.Get(Of IClinicServicesDataModuleService)(True)
+        service.GetBenefitFamily(1001)
+        Dim previousRx As cParticipantRX = service.BenefitFamily.CurrentParticipants.First(Function(p) p.FamilyMember.FFMemberID = 100101).cParticipantRXList(0)
+        GivePackages(previousRx, 13)
+        Dim previous As DataTable = previousRx.RxFoodPackage.Tables(0)
+        previous.Columns.Add("F2", GetType(Decimal))
+        Dim juiceRow As DataRow = previous.Rows.Cast(Of DataRow)().Single(Function(r) r("ItemID").Equals(Juice))
+        juiceRow("F2") = juiceRow("F1")
+        juiceRow("F1") = DBNull.Value
+        previous.Columns("Total").Expression = "ISNULL(F1, 0) + ISNULL(F2, 0)"
+        Dim raise As New TALMEBEX.Infrastructure.Interface.BusinessEntities.ClientList(Of cFoodChange) From {
+            New cFoodChange With {.PCon_ID = FruitsAndVegetables, .ChangeTypeCd = "CHNG", .ChangeQt = 49}}
+
+        Dim rx As cParticipantRX = service.CreateParticipantRx(raise, previousRx, FirstOfMonth, ProfileId(13))
+
+        Dim table As DataTable = rx.RxFoodPackage.Tables(0)
+        Assert.Equal({"F1", "F2", "F3", "F4"}, table.Columns.Cast(Of DataColumn)().Skip(14).Select(Function(c) c.ColumnName))
+        Dim row = Function(id As Guid) table.Rows.Cast(Of DataRow)().Single(Function(r) r("ItemID").Equals(id))
+        Assert.Equal({47D, 1D, 1D}, {"F1", "F2", "F3"}.Select(Function(f) CDec(row(FruitsAndVegetables)(f))))
+        Assert.Equal(2D, CDec(row(Juice)("F4")))
+        Assert.Equal(49D, Quantity(rx.RxFoodPackage, FruitsAndVegetables))
     End Sub
 
     <Fact>
