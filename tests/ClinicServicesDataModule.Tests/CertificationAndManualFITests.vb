@@ -5,7 +5,7 @@ Imports TALMEBEX.Shell
 Imports TALMEBEX.SystemParameterController.Services
 
 ''' <summary>
-''' Jobs 8 and 9: certification snapshots and manual FIs, read and saved with the family.
+''' Certification snapshots and manual FIs, read and saved with the family.
 ''' </summary>
 Public Class CertificationAndManualFITests
 

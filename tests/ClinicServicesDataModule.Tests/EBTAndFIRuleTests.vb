@@ -4,7 +4,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.Custom
 Imports TALMEBEX.SystemParameterController.Services
 
 ''' <summary>
-''' Job 29: the EBT card rules (active, hot, replacement) on a loaded family's card, the FI rules
+''' The EBT card rules (active, hot, replacement) on a loaded family's card, the FI rules
 ''' (reprintable, voidable, its description) and the family's floating day.
 ''' </summary>
 Public Class EBTAndFIRuleTests

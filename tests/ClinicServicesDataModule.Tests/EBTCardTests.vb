@@ -3,7 +3,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Job 7: EBT cards are looked up by number and saved.
+''' EBT cards are looked up by number and saved.
 ''' </summary>
 Public Class EBTCardTests
 

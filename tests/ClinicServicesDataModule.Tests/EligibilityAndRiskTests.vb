@@ -4,7 +4,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.Custom
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 
 ''' <summary>
-''' Job 26: high risk and risk priority, missing proofs, the eligibility check result's own rule and
+''' High risk and risk priority, missing proofs, the eligibility check result's own rule and
 ''' the bloodwork normal checks, on the participants of a loaded family.
 ''' </summary>
 Public Class EligibilityAndRiskTests

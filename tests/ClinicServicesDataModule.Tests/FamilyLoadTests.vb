@@ -4,7 +4,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Job 2: a benefit family loads from the server stand-in in each of its forms.
+''' A benefit family loads from the server stand-in in each of its forms.
 ''' </summary>
 Public Class FamilyLoadTests
 

@@ -4,7 +4,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Jobs 3 to 6: create, save, retrieve participants into, clear, refresh and clone a family.
+''' Create, save, retrieve participants into, clear, refresh and clone a family.
 ''' </summary>
 Public Class FamilySaveTests
 

@@ -3,7 +3,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.Custom
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 
 ''' <summary>
-''' Job 28: the Rx food package datasets the family load builds from its state FIs and parsed back, their
+''' The Rx food package datasets the family load builds from its state FIs and parsed back, their
 ''' verification against the food rules, and the proration of a package to two thirds and one third.
 ''' </summary>
 Public Class FoodPackageRxTests

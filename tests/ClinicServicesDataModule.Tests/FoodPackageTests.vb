@@ -6,7 +6,7 @@ Imports TALMEBEX.FoodRuleController.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Jobs 14, 15, 16 and 18: prorating and parsing Rx packages, formula amounts, breastfeeding level
+''' Prorating and parsing Rx packages, formula amounts, breastfeeding level
 ''' descriptions and the participant Rxs made from profiles, on family 1001 (Ana, Sofia, Diego) and 1002 (Linh).
 ''' </summary>
 Public Class FoodPackageTests
@@ -85,7 +85,7 @@ Public Class FoodPackageTests
         Return diego
     End Function
 
-#Region " Job 14: prorate and parse an Rx "
+#Region " Prorate and parse an Rx "
 
     <Fact>
     Public Sub ProrateAndParseRxDatasetBuildsThePartialPackagesAndReparsesTheFamilysFoodItems()
@@ -147,7 +147,7 @@ Public Class FoodPackageTests
 
 #End Region
 
-#Region " Job 15: formula amount in a package "
+#Region " Formula amount in a package "
 
     <Fact>
     Public Sub FormulaAmountCountsThePreparedOuncesOfFormulaRowsOnly()
@@ -163,7 +163,7 @@ Public Class FoodPackageTests
 
 #End Region
 
-#Region " Job 16: breastfeeding level description "
+#Region " Breastfeeding level description "
 
     <Fact>
     Public Sub AssignBFLevelDescriptionDescribesTheRxsOfTheFamily()
@@ -294,7 +294,7 @@ Public Class FoodPackageTests
 
 #End Region
 
-#Region " Job 18: create participant Rxs "
+#Region " Create participant Rxs "
 
     <Fact>
     Public Sub CreateParticipantRxsAddsTheRxOfTheProfileAChildGrowsInto()

@@ -5,7 +5,7 @@ Imports TALMEBEX.GrowthDataController.Interface.BusinessEntities
 Imports TALMEBEX.GrowthDataController.Interface.Services
 
 ''' <summary>
-''' Job 24: the growth chart points of a loaded family's participants, their percentiles checked against
+''' The growth chart points of a loaded family's participants, their percentiles checked against
 ''' the LMS reference rows of the growth data service, adjusted percentiles and the change between visits.
 ''' </summary>
 Public Class GrowthChartTests

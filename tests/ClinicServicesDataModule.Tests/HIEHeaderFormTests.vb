@@ -4,7 +4,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Job 32: Import From HIE on a form derived from the HIE navigator form, and the rules of its button.
+''' Import From HIE on a form derived from the HIE navigator form, and the rules of its button.
 ''' </summary>
 Public Class HIEHeaderFormTests
 

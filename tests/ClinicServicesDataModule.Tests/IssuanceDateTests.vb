@@ -5,7 +5,7 @@ Imports TALMEBEX.Shell
 Imports TALMEBEX.SystemParameterController.Services
 
 ''' <summary>
-''' Job 17: issuance dates on a calendar cycle and on the family's floating-day cycle.
+''' Issuance dates on a calendar cycle and on the family's floating-day cycle.
 ''' </summary>
 Public Class IssuanceDateTests
 

@@ -5,7 +5,7 @@ Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Jobs 10 and 11: read-only lookups and the recently read families.
+''' Read-only lookups and the recently read families.
 ''' </summary>
 Public Class LookupTests
 

@@ -3,7 +3,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Job 1: the module loads as the start joins it.
+''' The module loads as the start joins it.
 ''' </summary>
 Public Class ModuleLoadTests
 

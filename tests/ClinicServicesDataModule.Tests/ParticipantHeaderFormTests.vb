@@ -5,7 +5,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Job 31: the participant header navigator form, built through the WorkItem as the Shell builds it, and its rules.
+''' The participant header navigator form, built through the WorkItem as the Shell builds it, and its rules.
 ''' </summary>
 Public Class ParticipantHeaderFormTests
 

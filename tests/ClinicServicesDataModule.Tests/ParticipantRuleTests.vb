@@ -5,7 +5,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Jobs 19, 20 and 21: premature determination on a birth anthro, the member eligibility check and the
+''' Premature determination on a birth anthro, the member eligibility check and the
 ''' participant demographics for the health information exchange.
 ''' </summary>
 Public Class ParticipantRuleTests
@@ -26,7 +26,7 @@ Public Class ParticipantRuleTests
         Return Member(100102)
     End Function
 
-#Region " Job 19: premature determination "
+#Region " Premature determination "
 
     <Fact>
     Public Sub DeterminePrematureRecalculatesTheBirthAnthroFromThePregnancyWhenTheBirthDateChanges()
@@ -85,7 +85,7 @@ Public Class ParticipantRuleTests
 
 #End Region
 
-#Region " Job 20: member eligibility check "
+#Region " Member eligibility check "
 
     <Fact>
     Public Sub CheckMemberEligibilityWritesAWaitingStatusForTheMembersParticipant()
@@ -102,7 +102,7 @@ Public Class ParticipantRuleTests
 
 #End Region
 
-#Region " Job 21: HIE demographics "
+#Region " HIE demographics "
 
     <Fact>
     Public Sub DemographicsForHIEDescribeTheCurrentParticipantAndThePhysicalAddress()

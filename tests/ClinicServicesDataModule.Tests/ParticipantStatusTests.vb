@@ -1,7 +1,7 @@
 Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
 
 ''' <summary>
-''' Jobs 25 and 27: category, age, status, certification and application dates; pregnancy, gestation,
+''' Category, age, status, certification and application dates; pregnancy, gestation,
 ''' BMI and breastfeeding level, on the participants of a loaded family.
 ''' </summary>
 Public Class ParticipantStatusTests

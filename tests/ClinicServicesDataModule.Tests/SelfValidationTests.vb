@@ -3,7 +3,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
 
 ''' <summary>
-''' Job 30: Validation.Validate on the entities of a loaded family runs their SelfValidation rules and
+''' Validation.Validate on the entities of a loaded family runs their SelfValidation rules and
 ''' returns the WICValidationResults those rules add.
 ''' </summary>
 Public Class SelfValidationTests

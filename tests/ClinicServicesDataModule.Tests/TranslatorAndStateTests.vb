@@ -7,7 +7,7 @@ Imports TALMEBEX.Services.ClinicServices.BusinessObjects
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Jobs 22 and 23: the family translators handed to callers, the screen state kept in the root WorkItem
+''' The family translators handed to callers, the screen state kept in the root WorkItem
 ''' and the status shown through the StatusUpdate topic.
 ''' </summary>
 Public Class TranslatorAndStateTests

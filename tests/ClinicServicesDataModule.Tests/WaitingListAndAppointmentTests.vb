@@ -5,7 +5,7 @@ Imports TALMEBEX.ClinicServicesDataModule.Interface.Services
 Imports TALMEBEX.Shell
 
 ''' <summary>
-''' Jobs 12 and 13: waiting list updates, BFPC assignments and appointments reach the server and a reload shows them.
+''' Waiting list updates, BFPC assignments and appointments reach the server and a reload shows them.
 ''' </summary>
 Public Class WaitingListAndAppointmentTests
 
