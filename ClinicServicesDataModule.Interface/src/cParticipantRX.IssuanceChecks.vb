@@ -111,11 +111,11 @@ Partial Public Class cParticipantRX
             ' row matches on participant ID and income family, and a saved row matches on row ID
             ' and participant ID. Distinct drops a participant matched through several rows.
             Dim lstParticipants As List(Of cParticipant) = (From compPart In parts
-                                                            Where Not (Not (compPart.MomPart_ID = currentPart.MomPart_ID AndAlso
-                                                                            compPart.MomPart_ID <> Guid.Empty AndAlso
-                                                                            compPart.FMem_ID <> currentPart.FMem_ID) AndAlso
-                                                                       compPart.MomPart_ID <> currentPart.ID AndAlso
-                                                                       compPart.IsActiveStatus)
+                                                            Where Not (compPart.MomPart_ID = currentPart.MomPart_ID AndAlso
+                                                                       compPart.MomPart_ID <> Guid.Empty AndAlso
+                                                                       compPart.FMem_ID <> currentPart.FMem_ID) AndAlso
+                                                                  compPart.MomPart_ID <> currentPart.ID AndAlso
+                                                                  compPart.IsActiveStatus
                                                             From compIncFam In compPart.cParticipantIncFamilyList
                                                             Where If(compIncFam.IsNew,
                                                                      compIncFam.Part_ID = currentPart.ID AndAlso compIncFam.IncF_ID = partIncFam.IncF_ID,

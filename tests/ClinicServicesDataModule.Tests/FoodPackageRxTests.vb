@@ -93,6 +93,25 @@ Public Class FoodPackageRxTests
         Assert.Equal({"4800"}, alerts.Select(Function(a) a.Number))
     End Sub
 
+    ''' <summary>
+    ''' A package that ships a food directly, where the participant's current package does not, fails the
+    ''' direct-ship check with 4848.
+    ''' </summary>
+    <Fact>
+    Public Sub VerifyFoodPackageAlertsOnADirectShipDifferentFromTheCurrentPackage()
+        Dim service = LoadedFamily.Load(1001)
+        Dim sofia As cParticipant = LoadedFamily.Participant(service, 100102)
+        Dim current As cParticipantRX = sofia.cParticipantRXList(0)
+        Dim rx As cParticipantRX = service.CreateParticipantRx(New ClientList(Of TALMEBEX.FoodRuleController.Interface.BusinessEntities.cFoodChange), current, Date.Today, current.PPro_ID)
+        rx.FoodRuleService = current.FoodRuleService
+        rx.RxFoodPackage.Tables(0).Rows(0)("Direct") = True
+        Dim alerts As New ClientList(Of Alert)
+
+        Assert.False(rx.VerifyExistingFoodPackage(sofia, alerts, service.BenefitFamily.CurrentParticipants, False, Date.Today, Date.Today.AddMonths(1).AddDays(-1)))
+
+        Assert.Contains("4848", alerts.Select(Function(a) a.Number))
+    End Sub
+
     ''' <summary>Every quantity in a package that is not a whole number is reported, also after an earlier
     ''' row of that package has already raised an alert.</summary>
     <Theory>
