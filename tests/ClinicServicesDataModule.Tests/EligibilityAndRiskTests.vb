@@ -1,7 +1,10 @@
 Imports Microsoft.Practices.EnterpriseLibrary.Validation
+Imports Microsoft.Practices.CompositeUI
 Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
 Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.Custom
 Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
+Imports TALMEBEX.Infrastructure.Interface.Services
+Imports TALMEBEX.Services.ClinicServices.BusinessObjects
 
 ''' <summary>
 ''' High risk and risk priority, missing proofs, the eligibility check result's own rule and
@@ -53,6 +56,28 @@ Public Class EligibilityAndRiskTests
 
         Assert.Equal(header.InsertDt.ToLocalTime().ToString("MM/dd/yyyy"), header.MyModifiedDate)
         Assert.Equal(String.Empty, header.MyModifiedUser)
+    End Sub
+
+    ''' <summary>
+    ''' A risk header updated by one staff member and last modified by another shows the one who updated it.
+    ''' </summary>
+    <Fact>
+    Public Sub AnUpdatedRiskHeaderShowsTheStaffMemberWhoUpdatedIt()
+        Dim rootWorkItem As WorkItem = Nothing
+        Dim service = LoadedFamily.Load(1001, rootWorkItem)
+        Dim translator As IEntityTranslatorService = rootWorkItem.Services.Get(Of IEntityTranslatorService)(True)
+        Dim translators As List(Of IEntityTranslator) = service.RegisterBenefitFamilyEntityTranslators()
+        Dim serverFamily As BenefitFamilyDatasetEntity = translator.Translate(Of BenefitFamilyDatasetEntity)(service.BenefitFamilyDatasetEntity)
+        Dim header As RiskHeader = serverFamily.BenefitFamilyList(0).FamilyMemberList.First(Function(m) m.FFMemberID = 100101).ParticipantList(0).RiskHeaderList(0)
+        header.UpdateStfpID = New Guid("11111111-0000-0000-0000-000000000002")
+        header.UpdateDt = Date.UtcNow
+        header.ModifyStfpID = New Guid("11111111-0000-0000-0000-000000000001")
+
+        Dim clientFamily As cBenefitFamilyDatasetEntity = translator.Translate(Of cBenefitFamilyDatasetEntity)(serverFamily)
+        service.RemoveBenefitFamilyTranslators(translators)
+
+        Dim ana As cParticipant = clientFamily.cBenefitFamilyList(0).cFamilyMemberList.First(Function(m) m.FFMemberID = 100101).cParticipantList(0)
+        Assert.Equal("James Chen", ana.cRiskHeaderList(0).MyModifiedUser)
     End Sub
 
     <Fact>

@@ -222,7 +222,7 @@ Namespace EntityTranslators
             result.OriginalValues.Add("UpdateDt", value.UpdateDt)
             result.UpdateStfpID = value.UpdateStfpID
             result.OriginalValues.Add("UpdateStfpID", value.UpdateStfpID)
-            result.UpdatedUserName = GetUserName(value.ModifyStfpID)
+            result.UpdatedUserName = GetUserName(value.UpdateStfpID.GetValueOrDefault)
             riskDetList = service.Translate(Of cRiskDet())(value.RiskDetList)
             result.cRiskDetList = New ClientList(Of cRiskDet)(riskDetList)
             riskDetDeletedList = service.Translate(Of cRiskDet())(value.RiskDetDeletedList)
