@@ -128,10 +128,12 @@ Public Class GrowthChartTests
 
         Assert.Equal("NA", points(0).CentileChange)
         Assert.Equal("NA", points(0).AdjustedCentileChange)
+        Assert.Null(points(0).PercentileChange)
         For i As Integer = 1 To 2
             Dim change As String = Decimal.Round(CDec(points(i).UnadjustedPercentile.Value - points(i - 1).UnadjustedPercentile.Value), 0).ToString()
             Assert.Equal(change, points(i).CentileChange)
             Assert.Equal(change, points(i).AdjustedCentileChange)
+            Assert.Equal(CDbl(points(i).UnadjustedPercentile.Value - points(i - 1).UnadjustedPercentile.Value), CDbl(points(i).PercentileChange.Value), 3)
         Next
     End Sub
 
@@ -263,6 +265,32 @@ Public Class GrowthChartTests
         Dim expected As Double = LmsPercentile(rootWorkItem.Services.Get(Of IGrowthDataService)(True).GetGrowthData(), "A", "F", point.Age, 24 * PoundsToKg)
         Assert.True(expected > 99.87)
         AssertPercentile(expected, point.Percentile)
+    End Sub
+
+    ''' <summary>
+    ''' Where the reference rows have L = 0, a weight beyond three deviations is extended past them from
+    ''' M * e^(S*z), the limit of the power form.
+    ''' </summary>
+    <Fact>
+    Public Sub AWeightBeyondThreeDeviationsOnRowsWithLZeroIsExtendedPastThem()
+        Dim rootWorkItem As WorkItem = Nothing
+        Dim sofia As cParticipant = LoadedFamily.Participant(LoadedFamily.Load(1001, rootWorkItem), 100102)
+        Dim growthData As IGrowthDataService = rootWorkItem.Services.Get(Of IGrowthDataService)(True)
+        For Each row As cGrowthData In growthData.GetGrowthData()
+            row.LQt = 0
+        Next
+        sofia.CurrentAnthro.WeightLBS = 24D
+
+        sofia.UpdateGrowthChartObjects(growthData)
+
+        Dim point As WeightAge = sofia.WeightAges.First(Function(p) p.AnthroID = sofia.CurrentAnthro.ID)
+        Dim rows = growthData.GetGrowthData().Where(Function(r) r.ChartTypeCd = "A" AndAlso r.SexCd = "F").OrderBy(Function(r) r.ChartVariableQt).ToList()
+        Dim i As Integer = rows.FindLastIndex(Function(r) r.ChartVariableQt <= point.Age)
+        Dim t As Double = (point.Age - rows(i).ChartVariableQt) / (rows(i + 1).ChartVariableQt - rows(i).ChartVariableQt)
+        Dim m As Double = rows(i).MQt + (rows(i + 1).MQt - rows(i).MQt) * t
+        Dim s As Double = rows(i).SQt + (rows(i + 1).SQt - rows(i).SQt) * t
+        Dim sd3 As Double = m * Math.Exp(3 * s), sd2 As Double = m * Math.Exp(2 * s)
+        AssertPercentile(100 * NormalDistribution(3 + (24 * PoundsToKg - sd3) / (sd3 - sd2)), point.Percentile)
     End Sub
 
     <Fact>

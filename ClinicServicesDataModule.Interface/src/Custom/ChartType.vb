@@ -316,13 +316,13 @@ Namespace Custom
       End If
       'adjust if out of range
       If z1 < -3 Then
-        Dim z2 As Single = mQuantity * Convert.ToSingle((1 + lQuantity * sQuantity * (-3)) ^ (1 / lQuantity))
-        Dim z3 As Single = mQuantity * Convert.ToSingle((1 + lQuantity * sQuantity * (-2)) ^ (1 / lQuantity))
+        Dim z2 As Single = mQuantity * Convert.ToSingle(If(lQuantity <> 0, (1 + lQuantity * sQuantity * (-3)) ^ (1 / lQuantity), Math.Exp(sQuantity * (-3))))
+        Dim z3 As Single = mQuantity * Convert.ToSingle(If(lQuantity <> 0, (1 + lQuantity * sQuantity * (-2)) ^ (1 / lQuantity), Math.Exp(sQuantity * (-2))))
         z1 = -3 + (weight - z2) / (z3 - z2)
       End If
       If z1 > 3 Then
-        Dim z2 As Single = mQuantity * Convert.ToSingle((1 + lQuantity * sQuantity * 3) ^ (1 / lQuantity))
-        Dim z3 As Single = mQuantity * Convert.ToSingle((1 + lQuantity * sQuantity * 2) ^ (1 / lQuantity))
+        Dim z2 As Single = mQuantity * Convert.ToSingle(If(lQuantity <> 0, (1 + lQuantity * sQuantity * 3) ^ (1 / lQuantity), Math.Exp(sQuantity * 3)))
+        Dim z3 As Single = mQuantity * Convert.ToSingle(If(lQuantity <> 0, (1 + lQuantity * sQuantity * 2) ^ (1 / lQuantity), Math.Exp(sQuantity * 2)))
         z1 = 3 + (weight - z2) / (z2 - z3)
       End If
       Return z1
@@ -419,7 +419,7 @@ Namespace Custom
     End Function
 
     Protected Function CalculatePercentileChange(ByVal xVal As Single) As Single?
-      Return CalculatePercentile(xVal)
+      Return CalculatePercentile(xVal) - _prevpercentile
     End Function
 
 
