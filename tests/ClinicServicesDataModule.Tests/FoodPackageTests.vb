@@ -362,6 +362,28 @@ Public Class FoodPackageTests
         Assert.Equal(agree, diego.cParticipantRXList.Any(Function(r) ProfileId(52).Equals(r.PPro_ID) AndAlso r.EffectiveBegDt.Date = nextMonth))
     End Sub
 
+    ''' <summary>
+    ''' Staff agreeing to replace the unsaved Rx of the month replace that Rx, not an earlier unsaved one.
+    ''' </summary>
+    <Fact>
+    Public Sub ReplacingTheUnsavedRxOfTheMonthKeepsAnEarlierUnsavedRx()
+        Dim diego As cParticipant = DiegoTurningTwo()
+        Dim earlierRx As cParticipantRX = _service.CreateParticipantRx(Model(51), diego.cParticipantRXList(0).EffectiveBegDt.Date.AddMonths(-1), ProfileId(51))
+        earlierRx.Part_ID = diego.ID
+        diego.cParticipantRXList.Insert(0, earlierRx)
+        Dim unsavedRx As cParticipantRX = _service.CreateParticipantRx(Model(51), FirstOfMonth.AddMonths(1).AddDays(4), ProfileId(51))
+        unsavedRx.Part_ID = diego.ID
+        diego.cParticipantRXList.Add(unsavedRx)
+
+        Using answerer As New MessageBoxAnswerer(DialogResult.Yes)
+            _service.CreateParticipantRxs(True)
+            Assert.Equal(1, answerer.Asked)
+        End Using
+
+        Assert.Contains(earlierRx, diego.cParticipantRXList)
+        Assert.Equal({unsavedRx}, diego.cParticipantRXDeletedList)
+    End Sub
+
     <Fact>
     Public Sub CreateParticipantRxFromAModelTakesTheModelsPackages()
         _service.GetBenefitFamily(1001)

@@ -450,12 +450,11 @@ Partial Public Class ClinicServicesDataModuleService
 
                                             ElseIf participant.PreviousMilestoneFoodPackageRX.EditableIn Then
                                                 ' An editable milestone is replaced only when staff
-                                                ' answer Yes. The first unsaved prescription in the
-                                                ' list then moves to the deleted list, and it need
-                                                ' not be the milestone.
+                                                ' answer Yes. The milestone then moves to the deleted
+                                                ' list when it is still unsaved.
                                                 create = MessageBox.Show(String.Format(_rootWorkItem.Services.Get(Of IErrorMessageService)(True).GetErrorMessage(4847).PublicErrorDc), "Question", MessageBoxButtons.YesNo, MessageBoxIcon.Question).Equals(DialogResult.Yes)
                                                 If create Then
-                                                    Dim prevForReplacement As cParticipantRX = participant.cParticipantRXList.Find(Function(rxItem) rxItem.isNew)
+                                                    Dim prevForReplacement As cParticipantRX = participant.cParticipantRXList.Find(Function(rxItem) rxItem.isNew AndAlso rxItem Is participant.PreviousMilestoneFoodPackageRX)
                                                     If prevForReplacement IsNot Nothing Then
                                                         participant.cParticipantRXList.Remove(prevForReplacement)
                                                         participant.cParticipantRXDeletedList.Add(prevForReplacement)
