@@ -15,7 +15,7 @@ Public Class GrowthChartTests
 
     ''' <summary>
     ''' The percentile of y at x from the reference rows of one chart: L, M and S interpolated between
-    ''' the rows around x, z = ((y/M)^L - 1)/(L*S) (beyond 3 SD extended by the 2-to-3 SD distance),
+    ''' the rows around x, z = ((y/M)^L - 1)/(L*S), or ln(y/M)/S for L = 0 (beyond 3 SD extended by the 2-to-3 SD distance),
     ''' then the normal distribution.
     ''' </summary>
     Private Shared Function LmsPercentile(ByVal rows As IEnumerable(Of cGrowthData), ByVal chart As String, ByVal sex As String, ByVal x As Double, ByVal y As Double) As Double
@@ -26,9 +26,10 @@ Public Class GrowthChartTests
         Dim l As Double = low.LQt + (high.LQt - low.LQt) * t
         Dim m As Double = low.MQt + (high.MQt - low.MQt) * t
         Dim s As Double = low.SQt + (high.SQt - low.SQt) * t
-        Dim z As Double = ((y / m) ^ l - 1) / (l * s)
+        Dim z As Double = If(l = 0, Math.Log(y / m) / s, ((y / m) ^ l - 1) / (l * s))
         If z > 3 Then
-            Dim sd3 As Double = m * (1 + l * s * 3) ^ (1 / l), sd2 As Double = m * (1 + l * s * 2) ^ (1 / l)
+            Dim sd3 As Double = If(l = 0, m * Math.Exp(3 * s), m * (1 + l * s * 3) ^ (1 / l))
+            Dim sd2 As Double = If(l = 0, m * Math.Exp(2 * s), m * (1 + l * s * 2) ^ (1 / l))
             z = 3 + (y - sd3) / (sd3 - sd2)
         End If
         Return 100 * NormalDistribution(z)
@@ -284,13 +285,9 @@ Public Class GrowthChartTests
         sofia.UpdateGrowthChartObjects(growthData)
 
         Dim point As WeightAge = sofia.WeightAges.First(Function(p) p.AnthroID = sofia.CurrentAnthro.ID)
-        Dim rows = growthData.GetGrowthData().Where(Function(r) r.ChartTypeCd = "A" AndAlso r.SexCd = "F").OrderBy(Function(r) r.ChartVariableQt).ToList()
-        Dim i As Integer = rows.FindLastIndex(Function(r) r.ChartVariableQt <= point.Age)
-        Dim t As Double = (point.Age - rows(i).ChartVariableQt) / (rows(i + 1).ChartVariableQt - rows(i).ChartVariableQt)
-        Dim m As Double = rows(i).MQt + (rows(i + 1).MQt - rows(i).MQt) * t
-        Dim s As Double = rows(i).SQt + (rows(i + 1).SQt - rows(i).SQt) * t
-        Dim sd3 As Double = m * Math.Exp(3 * s), sd2 As Double = m * Math.Exp(2 * s)
-        AssertPercentile(100 * NormalDistribution(3 + (24 * PoundsToKg - sd3) / (sd3 - sd2)), point.Percentile)
+        Dim expected As Double = LmsPercentile(growthData.GetGrowthData(), "A", "F", point.Age, 24 * PoundsToKg)
+        Assert.True(expected > 99.87)
+        AssertPercentile(expected, point.Percentile)
     End Sub
 
     <Fact>
